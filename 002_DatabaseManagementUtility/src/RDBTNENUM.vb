@@ -1,0 +1,9 @@
+Imports System.Data.SqlClient
+Imports DatabaseManagementUtility.DBCreationModule
+
+Public Enum RDBTNENUM
+    ''' <summary>
+    ''' Starts at 1, so the default value 0 names no button.
+    ''' </summary>
+    RDATTACHDB_BTN = 1
+End Enum
