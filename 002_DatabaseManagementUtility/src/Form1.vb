@@ -14,18 +14,6 @@ Partial Friend Class Form1
     ''' Declare without a charset marshals strings as ANSI. Each DLL is loaded on its first call, so
     ''' a missing file surfaces there as DllNotFoundException, not when the form is built.
     ''' </summary>
-    Private Declare Function GetMissingTables Lib "..\DLL\InstallationUtil.dll" () As String
-    Private Declare Function IsCompatibleDatabase Lib "..\DLL\InstallationUtil.dll" (ByVal strServerName As String, ByVal strDBName As String, ByVal strUser As String, ByVal strPassword As String, ByVal bIsWindowsAuthentication As Boolean) As Integer
-    Private Declare Function IsPrivilegedClient Lib "..\DLL\InstallationUtil.dll" (ByVal strConnectionString As String, ByVal strDBName As String) As Integer
-    Private Declare Function IsPrivilegedServer Lib "..\DLL\InstallationUtil.dll" (ByVal strConnectionString As String) As Integer
-    Private Declare Function GetCompass20InstallPath Lib "..\DLL\InstallationUtil.dll" () As String
-    Private Declare Function GetLocalServer Lib "..\DLL\InstallationUtil.dll" () As String
-    Private Declare Function Is64BitInstance Lib "..\DLL\InstallationUtil.dll" (ByVal instanceName As String) As Boolean
-    Private Declare Function GetServerDataPath Lib "..\DLL\InstallationUtil.dll" (ByVal Instance As String) As String
-    Private Declare Function EncodeSQLPwd Lib "..\DLL\EncodeUtil.dll" (ByVal text As String) As String
-    Private Declare Function EncryptDecryptUserPasswords Lib "..\DLL\InstallationUtil.dll" (ByVal strConnectionString As String, ByVal bEncrypt As Boolean) As Integer
-    Private Declare Function SetDSNDetails Lib "..\DLL\InstallationUtil.dll" (ByVal strDSN As String, ByVal strKey As String, ByVal strVal As String) As Boolean
-    Private Declare Function GetServerToolPath Lib "..\DLL\InstallationUtil.dll" (ByVal Instance As String) As String
     ''' <summary>
     ''' The A alias takes ANSI strings. shortPath must be a preallocated String such as Space(260),
     ''' and shortBufferSize must not exceed its length. A result of zero means failure. A result

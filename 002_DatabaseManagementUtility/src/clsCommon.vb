@@ -18,9 +18,6 @@ Friend Class ClsCommon
     Private Declare Function SQLFreeConnect Lib "odbc32.dll" (ByVal hDbc As Integer) As Short
     Private Declare Function SQLFreeEnv Lib "odbc32.dll" (ByVal hEnv As Integer) As Short
     Private Declare Function PathIsNetworkPath Lib "shlwapi" Alias "PathIsNetworkPathA" (ByVal pszPath As String) As Long
-    Private Declare Function GetServerDataPath Lib "..\DLL\InstallationUtil.dll" (ByVal Instance As String) As String
-    Private Declare Function ReplacePasswordWithStarInConnString Lib "..\DLL\InstallationUtil.dll" (ByVal strConnectionString As String) As String
-    Private Declare Function GETDSNDetails Lib "..\DLL\InstallationUtil.dll" (ByVal strDSN As String, ByVal strKey As String) As String
 
     ' Getting edition of the SQL Server.
     Public Function GetSQLEdition(ByRef strServer As String, ByRef strUser As String, ByRef strPass As String, ByRef strTrust As String, ByRef blnLoadtime As Boolean, Optional ByVal bSilent As Boolean = False) As String

@@ -183,6 +183,7 @@ namespace CompassUtil
     [ComImport()]
     [TypeLibType(TypeLibTypeFlags.FCanCreate)]
     [ClassInterface(ClassInterfaceType.None)]
+    [ComSourceInterfaces("CompassUtil.__WaitForEvent\0\0")]
     public class CommonClass : _Common, Common
     {
         /// <summary>
@@ -246,5 +247,6 @@ namespace CompassUtil
         [DispId(1610809361)]
         [MethodImpl(MethodImplOptions.InternalCall)]
         public virtual extern void DeleteE2File(int lngAccountID, int lngCommID);
+        public virtual extern event __WaitForEvent_EventReceivedEventHandler EventReceived;
     }
 }

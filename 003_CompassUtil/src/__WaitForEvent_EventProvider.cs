@@ -105,9 +105,43 @@ namespace CompassUtil
             m_ConnectionPointContainer = (System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)ConnectionPointContainer;
         }
 
+        event __WaitForEvent_EventReceivedEventHandler __WaitForEvent_Event.EventReceived
+        {
+            add { add_EventReceived(value); }
+            remove { remove_EventReceived(value); }
+        }
+
+        /// <summary>
+        /// Unadvises every sink still connected and releases the connection point.
+        /// </summary>
+        ~__WaitForEvent_EventProvider()
+        {
+            ReleaseConnection();
+        }
+
+        private void ReleaseConnection()
+        {
+            lock (this)
+            {
+                if (m_ConnectionPoint == null)
+                    return;
+                try
+                {
+                    foreach (__WaitForEvent_SinkHelper SinkHelper in m_aEventSinkHelpers)
+                        m_ConnectionPoint.Unadvise(SinkHelper.m_dwCookie);
+                    System.Runtime.InteropServices.Marshal.ReleaseComObject(m_ConnectionPoint);
+                }
+                catch (System.Exception)
+                {
+                }
+                m_ConnectionPoint = null;
+                m_aEventSinkHelpers = null;
+            }
+        }
+
         public void Dispose()
         {
-            Finalize();
+            ReleaseConnection();
             System.GC.SuppressFinalize(this);
         }
 
