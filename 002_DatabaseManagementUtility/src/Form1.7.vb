@@ -438,7 +438,7 @@ Line1:
             ' This connection always uses Windows authentication against cmbServer.Text. The
             ' attach therefore runs under the account running this tool, not under the SQL login
             ' entered and checked above. An empty Database= leaves the login's default database.
-            Dim strconnOpposeSvr As String = strProvider & "Server=" & cmbServer.Text & ";Database=;Integrated Security=SSPI"
+            Dim strconnOpposeSvr As String = "Server=" & cmbServer.Text & ";Database=;Integrated Security=SSPI"
             ConnOpposeSvr = New SqlConnection(strconnOpposeSvr)
             SqlCommand = New SqlCommand("", ConnOpposeSvr)
             ' With the LDF included, an LDF path is required; without it, only the MDF file is

@@ -11,12 +11,12 @@ Friend Class ClsCommon
     Private Const UTILITY_NAME As String = "Database Management Utility"
     Private strProvider As String
 
-    Private Declare Function SQLAllocEnv Lib "odbc32.dll" (ByRef phenv As Integer) As Short
-    Private Declare Function SQLAllocHandle Lib "odbc32.dll" (ByVal hType As Short, ByVal hInput As Integer, ByRef phOutput As Integer) As Short
-    Private Declare Function SQLBrowseConnect Lib "odbc32.dll" (ByVal hDbc As Integer, ByVal szConnStrIn As String, ByVal cbConnStrIn As Short, ByVal szConnStrOut As String, ByVal cbConnStrOutMax As Short, ByRef pcbconnstrout As Short) As Short
-    Private Declare Function SQLDisconnect Lib "odbc32.dll" (ByVal hDbc As Integer) As Short
-    Private Declare Function SQLFreeConnect Lib "odbc32.dll" (ByVal hDbc As Integer) As Short
-    Private Declare Function SQLFreeEnv Lib "odbc32.dll" (ByVal hEnv As Integer) As Short
+    Private Declare Function SQLAllocEnv Lib "odbc32.dll" (ByRef phenv As IntPtr) As Short
+    Private Declare Function SQLAllocHandle Lib "odbc32.dll" (ByVal hType As Short, ByVal hInput As IntPtr, ByRef phOutput As IntPtr) As Short
+    Private Declare Function SQLBrowseConnect Lib "odbc32.dll" (ByVal hDbc As IntPtr, ByVal szConnStrIn As String, ByVal cbConnStrIn As Short, ByVal szConnStrOut As String, ByVal cbConnStrOutMax As Short, ByRef pcbconnstrout As Short) As Short
+    Private Declare Function SQLDisconnect Lib "odbc32.dll" (ByVal hDbc As IntPtr) As Short
+    Private Declare Function SQLFreeConnect Lib "odbc32.dll" (ByVal hDbc As IntPtr) As Short
+    Private Declare Function SQLFreeEnv Lib "odbc32.dll" (ByVal hEnv As IntPtr) As Short
     Private Declare Function PathIsNetworkPath Lib "shlwapi" Alias "PathIsNetworkPathA" (ByVal pszPath As String) As Long
 
     ' Getting edition of the SQL Server.
@@ -141,8 +141,8 @@ ErrHandler:
         On Error GoTo ErrHandler
         Const EXMNAME As String = "ChangeDatabaseSelection::clsCommon::getSQLServerList"
         Dim retcode As Int32
-        Dim hdbc As Int32
-        Dim henv As Int32
+        Dim hdbc As IntPtr
+        Dim henv As IntPtr
         Dim maxlen As Int32
         Dim strCon As String
         Dim strRes As String
@@ -323,10 +323,9 @@ ErrorRoutine:
         Dim strDataFilePath As String
         Dim strLogFilePath As String
         Dim strCmdArgs As String
-        Dim adpRestore As OleDb.OleDbDataAdapter
-        Dim dsRestore As DataSet
+        Dim strDataFileName As String
+        Dim strLogFileName As String
         Dim SvrDataPath As String
-        Dim rows As Integer
         Dim Arg As String
         Dim CompactEXE As String
 
@@ -353,25 +352,24 @@ ErrorRoutine:
 
                 My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & strRestoreQry)
                 rsRestore = ExecuteSQLQuery(strRestoreQry, strConnString, True)
-                dsRestore = New DataSet()
-                adpRestore = New OleDb.OleDbDataAdapter()
-                adpRestore.MissingSchemaAction = MissingSchemaAction.AddWithKey
-                ' Fill accepts an ADO recordset as its source and copies it into a DataSet table,
-                ' so the file list can be read by row and column.
-                rows = adpRestore.Fill(dsRestore, rsRestore, "ADODB.RecordSet")
+                ' FILELISTONLY gives the logical data file name in the first row and the log file
+                ' name in the second.
+                strDataFileName = rsRestore.Fields(0).Value.ToString()
+                rsRestore.MoveNext()
+                strLogFileName = rsRestore.Fields(0).Value.ToString()
                 ' The time stamp has minute resolution, so two restores of the same name within
                 ' one minute produce the same file names.
                 strDataFilePath = SvrDataPath + "\" + strDBName + "_" + System.DateTime.Now.ToString("ddMMyyHHmm") + "_Data.mdf"
                 strLogFilePath = SvrDataPath + "\" + strDBName + "_" + System.DateTime.Now.ToString("ddMMyyHHmm") + "_Log.ldf"
 
                 ' Expects FILELISTONLY to return at least two rows: row 0 is moved as the data
-                ' file and row 1 as the log file. With fewer rows an IndexOutOfRangeException goes
-                ' to the Catch and then to ErrorRoutine. FILE=1 picks the first backup set in the
+                ' file and row 1 as the log file. With fewer rows, or none, reading the fields
+                ' raises an error that goes to the Catch and then to ErrorRoutine. FILE=1 picks the first backup set in the
                 ' file, and STATS=10 reports progress every 10 percent.
                 strRestoreQry = "RESTORE DATABASE [" & Replace(strDBName, "]", "]]") & "] " & _
                                 "FROM DISK = '" & Replace(strBakFilePath, "'", "''") & "' " & _
-                                "WITH FILE=1, MOVE '" & Replace(dsRestore.Tables(0).Rows(0).Item(0).ToString(), "'", "''") & "' TO '" & Replace(strDataFilePath, "'", "''") & "'," & _
-                                "MOVE '" & Replace(dsRestore.Tables(0).Rows(1).Item(0).ToString(), "'", "''") & "' TO '" & Replace(strLogFilePath, "'", "''") & "',NOUNLOAD, STATS = 10"
+                                "WITH FILE=1, MOVE '" & Replace(strDataFileName, "'", "''") & "' TO '" & Replace(strDataFilePath, "'", "''") & "'," & _
+                                "MOVE '" & Replace(strLogFileName, "'", "''") & "' TO '" & Replace(strLogFilePath, "'", "''") & "',NOUNLOAD, STATS = 10"
                 My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & strRestoreQry)
                 ExecuteSQLQuery(strRestoreQry, strConnString, True)
                 bRestoreDB = True
