@@ -6,7 +6,8 @@
 # of stubs/ADODB/SqlServer.vb, the DSN details of the active database); the install path with its
 # Database folder, the stored connection string and an upgrade script; the Windows folder with
 # Frontshell.ini; the instance's databases (SQLite files: master, CompassDB, OtherDB, which lacks
-# tables); and the Fixed2k ODBC DSN (SQLite through unixODBC).
+# tables); the logins sa, compassuser (no server rights; reads and writes CompassDB) and
+# reportuser (only reads CompassDB); and the Fixed2k ODBC DSN (SQLite through unixODBC).
 stubs=$(cd "$(dirname "${BASH_SOURCE[0]}")" && pwd)
 env_dir=$(realpath -m "${1:-$stubs/../.env}")
 
@@ -48,11 +49,11 @@ if [ ! -d "$env_dir" ]; then
 CREATE TABLE sysdatabases (name TEXT, filename TEXT);
 CREATE TABLE syslogins (name TEXT, password TEXT, sysadmin INTEGER);
 INSERT INTO sysdatabases VALUES ('master', '$data/master.mdf'), ('CompassDB', '$data/CompassDB.mdf'), ('OtherDB', '$data/OtherDB.mdf');
-INSERT INTO syslogins VALUES ('sa', '<DEFAULT_SA_PASSWORD>', 1), ('compassuser', 'compass123', 0);
+INSERT INTO syslogins VALUES ('sa', '<DEFAULT_SA_PASSWORD>', 1), ('compassuser', 'compass123', 0), ('reportuser', 'report123', 0);
 SQL
     sqlite3 "$data/CompassDB.mdf" <<'SQL'
-CREATE TABLE sysusers (name TEXT);
-INSERT INTO sysusers VALUES ('compassuser');
+CREATE TABLE sysusers (name TEXT, role TEXT);
+INSERT INTO sysusers VALUES ('compassuser', 'db_datareader'), ('compassuser', 'db_datawriter'), ('reportuser', 'db_datareader');
 CREATE TABLE Users (user_id INTEGER PRIMARY KEY, name TEXT, password TEXT);
 INSERT INTO Users VALUES (1, 'admin', 'admin123'), (2, 'operator', 'operator123');
 CREATE TABLE user_security_options (user_id INTEGER, Global_Option_id INTEGER, value TEXT);
@@ -62,8 +63,6 @@ INSERT INTO Companies VALUES (105, '1');
 CREATE TABLE DealerFeatures (CompassXML TEXT);
 SQL
     sqlite3 "$data/OtherDB.mdf" <<'SQL'
-CREATE TABLE sysusers (name TEXT);
-INSERT INTO sysusers VALUES ('compassuser');
 CREATE TABLE Users (user_id INTEGER PRIMARY KEY, name TEXT, password TEXT);
 SQL
     sqlite3 "$env_dir/Fixed2k.db" <<'SQL'

@@ -47,7 +47,7 @@ Module InstallationUtil
     End Function
 
     Public Function GetServerToolPath(ByVal Instance As String) As String
-        Return InstanceValue(Instance, "Tools\ClientSetup", "Path") & "\sqlcmd.exe"
+        Return IO.Path.Combine(InstanceValue(Instance, "Tools\ClientSetup", "Path"), "sqlcmd.exe")
     End Function
 
     ''' <summary>

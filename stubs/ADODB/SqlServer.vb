@@ -16,8 +16,8 @@ Namespace SqlServerStandIn
     ''' SQLDataRoot (the data folder), Edition (with "(64-bit)" on a 64-bit instance) and TcpPort;
     ''' "&lt;id&gt;\Tools\ClientSetup" holds Path, the folder of sqlcmd.exe. In the data folder
     ''' master.mdf holds sysdatabases (name, filename) and syslogins (name, password, sysadmin); a
-    ''' database holds sysusers (name), the logins that may use it, and sysfiles (name, type), its
-    ''' logical file names.
+    ''' database holds sysusers (name, role), the logins that may use it and their roles (such as
+    ''' db_datareader), and sysfiles (name, type), its logical file names.
     ''' </summary>
     Public Module Layout
         Public Const REGPATH_SQLSERVER As String = "SOFTWARE\Microsoft\Microsoft SQL Server"
@@ -120,7 +120,7 @@ Namespace SqlServerStandIn
             Me.SysAdmin = sysAdmin
             Me.Database = database
             Dim file = DatabaseFile(database)
-            If file Is Nothing OrElse Not (sysAdmin OrElse IsMaster() OrElse HasUser(file, login)) Then
+            If file Is Nothing OrElse Not (sysAdmin OrElse IsMaster() OrElse HasRole(file, login, "%")) Then
                 Throw Server.Failure("Cannot open database """ & database & """ requested by the login. The login failed.")
             End If
             Conn = OpenFile(file)
@@ -155,9 +155,12 @@ Namespace SqlServerStandIn
             Return Path.Combine(DataRoot, "master.mdf")
         End Function
 
-        Private Shared Function HasUser(ByVal file As String, ByVal login As String) As Boolean
+        ''' <summary>
+        ''' Whether the login is a user of the database with a role that matches (LIKE) the pattern.
+        ''' </summary>
+        Private Shared Function HasRole(ByVal file As String, ByVal login As String, ByVal role As String) As Boolean
             Using c = OpenFile(file)
-                Return Run(c, "SELECT COUNT(*) FROM sqlite_master WHERE name = 'sysusers'") > 0 AndAlso Run(c, "SELECT COUNT(*) FROM sysusers WHERE name = ? COLLATE NOCASE", login) > 0
+                Return Run(c, "SELECT COUNT(*) FROM sqlite_master WHERE name = 'sysusers'") > 0 AndAlso Run(c, "SELECT COUNT(*) FROM sysusers WHERE name = ? COLLATE NOCASE AND role LIKE ?", login, role) > 0
             End Using
         End Function
 
@@ -209,7 +212,7 @@ Namespace SqlServerStandIn
             End If
 
             sql = Regex.Replace(sql, "IS_SRVROLEMEMBER\s*\(\s*N?'[^']*'\s*\)", If(SysAdmin, "1", "0"), o)
-            sql = Regex.Replace(sql, "IS_MEMBER\s*\(\s*N?'[^']*'\s*\)", If(SysAdmin OrElse Not IsMaster(), "1", "0"), o)
+            sql = Regex.Replace(sql, "IS_MEMBER\s*\(\s*N?'([^']*)'\s*\)", Function(r) If(SysAdmin OrElse HasRole(DatabaseFile(Database), Login, r.Groups(1).Value), "1", "0"), o)
             sql = Regex.Replace(sql, "SERVERPROPERTY\s*\(\s*N?'edition'\s*\)", "'" & Edition.Replace("'", "''") & "'", o)
             sql = Regex.Replace(sql, "\bmaster\.dbo\.", If(IsMaster(), "", "master."), o)
             sql = Regex.Replace(sql, "\bdbo\.", "", o)

@@ -12,14 +12,15 @@ static void unix_path(char *out, const char *in, size_t size)
     out[i] = '\0';
 }
 
-/* There are no 8.3 names here: the short path is the path itself. It is written when it fits
- * the buffer; otherwise the length needed is returned. */
+/* There are no 8.3 names here: the short path is the path itself, with slashes, the form that
+ * Mono hands on to another process unchanged. It is written when it fits the buffer; otherwise
+ * the length needed is returned. */
 int GetShortPathNameA(const char *longPath, char *shortPath, int bufferSize)
 {
     int length = (int)strlen(longPath);
     if (length > bufferSize)
         return length + 1;
-    memcpy(shortPath, longPath, length + 1);
+    unix_path(shortPath, longPath, length + 1);
     return length;
 }
 

@@ -10,6 +10,13 @@ Module SqlCmd
         For i = 0 To args.Length - 2 Step 2
             options(args(i)) = args(i + 1)
         Next
+        ' Mono starts a process by splitting its command line as a POSIX shell does, so the
+        ' backslash of an unquoted HOST\INSTANCE is lost: this machine's name run together with
+        ' more is read as HOST\INSTANCE again.
+        Dim host = Environment.MachineName
+        If options.ContainsKey("-S") AndAlso options("-S").Length > host.Length AndAlso options("-S").StartsWith(host, StringComparison.OrdinalIgnoreCase) AndAlso options("-S")(host.Length) <> ","c Then
+            options("-S") = options("-S").Insert(host.Length, "\")
+        End If
         Dim value = Function(k As String) If(options.ContainsKey(k), options(k), "")
         Dim connectionString = "Server=" & value("-S") & ";Database=" & value("-d") & ";" &
             If(options.ContainsKey("-U"), "Uid=" & value("-U") & ";Pwd=" & value("-P") & ";", "Trusted_Connection=Yes;")

@@ -1,0 +1,154 @@
+''' <summary>
+''' One test a job of the program, through Form1 as the program shows it, against the SQL Server
+''' stand-in and the installed environment of stubs/env.sh.
+''' </summary>
+Public Class JobTests
+    Private ReadOnly Store As New ODBCUtil.ODBCUtil
+
+    Private Shared Function BackupFolder() As String
+        Return IO.Path.Combine(EnvironmentFolder, "CompassDataBase", "Backup")
+    End Function
+
+    <Fact>
+    Public Sub StartShowsTheActiveDatabaseFromTheStoredConnectionStringAndTheDsnDetails()
+        Store.WriteConnection(GetCompass20InstallPath() & "\Database", "DSN=SQLCompass;UID=compassuser;PWD=compass123;DATABASE=CompassDB;SERVER=" & RunningForm.Server & ";")
+        SetDSNDetails("SQLCompass", "Server", RunningForm.Server)
+        SetDSNDetails("SQLCompass", "Database", "CompassDB")
+        Using program As New RunningForm
+            Assert.Equal(RunningForm.Server, program.Form.LabelServerName.Text)
+            Assert.Equal("compassuser", program.Form.LabelUserName.Text)
+            Assert.Equal("CompassDB", program.Form.LabelDB.Text)
+            Assert.True(program.Form.rdoRestoreDB.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ChangeDatabaseRefusesAnIncompleteDatabaseAndALoginWithoutRightsThenChanges()
+        Store.WriteConnection(GetCompass20InstallPath() & "\Database", "DSN=SQLCompass;UID=compassuser;PWD=compass123;DATABASE=OtherDB;SERVER=" & RunningForm.Server & ";")
+        Using program As New RunningForm
+            Dim form = program.Form
+            Assert.Contains("OtherDB", program.FetchDatabases("sa", RunningForm.SA_PASSWORD))
+            form.cmbDatabase.Text = "OtherDB"
+            program.Click(form.Butforfun)
+            Assert.EndsWith("Missing tables: user_security_options, Companies, DealerFeatures", program.Last)
+
+            program.FetchDatabases("reportuser", "report123")
+            form.cmbDatabase.Text = "CompassDB"
+            program.Click(form.Butforfun)
+            Assert.StartsWith("Current SQL user does not have sufficient privilege", program.Last)
+
+            program.FetchDatabases("sa", RunningForm.SA_PASSWORD)
+            form.cmbDatabase.Text = "CompassDB"
+            program.Click(form.Butforfun)
+            Assert.Equal("Database changed successfully", program.Last)
+            Assert.Equal("CompassDB", form.LabelDB.Text)
+        End Using
+        Assert.Equal("DSN=SQLCompass;UID=sa;PWD=" & RunningForm.SA_PASSWORD & ";DATABASE=CompassDB;SERVER=" & RunningForm.Server & ";", Store.ReadConnectionString(0))
+        Assert.Equal("CompassDB", GETDSNDetails("SQLCompass", "Database"))
+        Dim frontshell = File.ReadAllText(IO.Path.Combine(EnvironmentFolder, "Windows", "Frontshell.ini"))
+        Assert.Contains("Database Connection=Driver={ODBC Driver 13 for SQL Server};server={" & RunningForm.Server & "};Trusted_Connection=no;uid=sa;database=CompassDB", frontshell)
+        Assert.Contains("Express Edition", New SystemUtility.clsIniFile().ini_get("database", "SQLEdition", ""))
+        Assert.Contains(2L, Query("CompassDB", "SELECT version FROM SchemaVersion"))
+    End Sub
+
+    <Fact>
+    Public Sub BackupWritesTheDatabaseToTheBackupFolder()
+        Using program As New RunningForm
+            program.Form.chkBackUpDB.Checked = True
+            program.FetchDatabases("sa", RunningForm.SA_PASSWORD)
+            program.Form.cmbDatabase.Text = "OtherDB"
+            program.Click(program.Form.Butforfun)
+            Assert.StartsWith("Database Backup created Successfully", program.Last)
+        End Using
+        Dim backup = Directory.GetFiles(BackupFolder(), "OtherDB_*.bak").Single()
+        Assert.Equal(2, Query("master", "RESTORE FILELISTONLY FROM DISK = '" & backup & "'").Count)
+    End Sub
+
+    <Fact>
+    Public Sub RestoreMakesANewDatabaseThatFetchDatabasesLists()
+        Dim backup = NewBackup()
+        Dim name = "Restored" & Now.ToString("HHmmssfff")
+        Using program As New RunningForm
+            Dim form = program.Form
+            program.Answer = DialogResult.No
+            form.rdoRestoreDB.Checked = True
+            form.Backup_fileList.SelectedItem = IO.Path.GetFileName(backup)
+            form.RestoreDBname.Text = name
+            form.txtUserName.Text = "sa"
+            form.txtPassword.Text = RunningForm.SA_PASSWORD
+            program.Click(form.Butforfun)
+            Assert.StartsWith("Restored database successfully.Press Yes", program.Last)
+            form.rdoChangeDB.Checked = True
+            Assert.Contains(name, program.FetchDatabases("sa", RunningForm.SA_PASSWORD))
+        End Using
+        Assert.Equal(4, Query(name, "SELECT name FROM sysobjects WHERE name IN ('Users', 'user_security_options', 'Companies', 'DealerFeatures')").Count)
+    End Sub
+
+    <Fact>
+    Public Sub PurgeDeletesTheChosenBackup()
+        Dim backup = NewBackup()
+        Using program As New RunningForm
+            Dim form = program.Form
+            form.rdoRestoreDB.Checked = True
+            form.rdPurge.Checked = True
+            form.Backup_fileList.SelectedItem = IO.Path.GetFileName(backup)
+            program.Click(form.Butforfun)
+            Assert.StartsWith("Deleted the back up file " & IO.Path.GetFileName(backup), program.Last)
+            Assert.DoesNotContain(IO.Path.GetFileName(backup), form.Backup_fileList.Items.Cast(Of Object)().Select(Function(o) CStr(o)))
+        End Using
+        Assert.False(File.Exists(backup))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteRefusesTheActiveDatabaseAndDropsAnotherAfterItsBackup()
+        Dim name = "ToDelete" & Now.ToString("HHmmssfff")
+        Assert.True(New ClsCommon().RestoreDatabase(RunningForm.Server, "sa", RunningForm.SA_PASSWORD, "No", name, NewBackup(), EnvironmentFolder & "\CompassDataBase"))
+        Using program As New RunningForm
+            Dim form = program.Form
+            form.rdDeleteDB.Checked = True
+            program.FetchDatabases("sa", RunningForm.SA_PASSWORD)
+            form.cmbDatabase.Text = form.LabelDB.Text
+            program.Click(form.Butforfun)
+            Assert.StartsWith("The selected database '" & form.LabelDB.Text & "'  is active Compass Database", program.Last)
+
+            form.cmbDatabase.Text = name
+            program.Click(form.Butforfun)
+            Assert.StartsWith("Deleted database " & name & " successfully.", program.Last)
+        End Using
+        Assert.Empty(Query("master", "SELECT name FROM sysdatabases WHERE name = '" & name & "'"))
+        Assert.Single(Directory.GetFiles(BackupFolder(), name & "_*.bak"))
+    End Sub
+
+    <Fact>
+    Public Sub ExecuteSqlScriptsRunsThePastedScriptOnTheChosenDatabase()
+        Dim table = "Pasted" & Now.ToString("HHmmssfff")
+        Using program As New RunningForm
+            Dim form = program.Form
+            form.RadioButton1.Checked = True
+            program.FetchDatabases("sa", RunningForm.SA_PASSWORD)
+            form.cmbDatabase.Text = "OtherDB"
+            form.TextBox1.Text = "CREATE TABLE " & table & " (x INTEGER); INSERT INTO " & table & " VALUES (7);"
+            program.Click(form.Butforfun)
+            Assert.Equal("SQL script ran successfully", program.Last)
+        End Using
+        Assert.Equal(New Object() {7L}, Query("OtherDB", "SELECT x FROM " & table))
+    End Sub
+
+    <Fact>
+    Public Sub MigrateAccessDbNamesTheAccessFilesMissingFromTheFolder()
+        Dim folder = IO.Path.Combine(EnvironmentFolder, "Access" & Now.ToString("HHmmssfff"))
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(IO.Path.Combine(folder, "Download.mdb"), "")
+        File.WriteAllText(IO.Path.Combine(folder, "History.mdb"), "")
+        Using program As New RunningForm
+            Dim form = program.Form
+            program.Answer = DialogResult.Yes
+            form.rdMigrateAccess.Checked = True
+            form.lblAccessDBPath.Text = folder
+            form.txtUserName.Text = "sa"
+            form.txtPassword.Text = RunningForm.SA_PASSWORD
+            program.Click(form.Butforfun)
+            Assert.Equal("The following files are missing in the folder " & folder & "." & vbCrLf & vbCrLf & "E20001.mdb" & vbCrLf & "System.mda ", program.Last)
+        End Using
+    End Sub
+End Class
