@@ -1,5 +1,6 @@
 # The installed environment that the program reads on a Windows machine where the product is
-# installed, made of stand-ins. Source it: `. stubs/env.sh [DIR]` creates DIR (default: .env in
+# installed, made of stand-ins. Source it: `. stubs/env.sh [DIR]` creates DIR (default: $COMPASS_ENV
+# if set, else .env in
 # the checkout, which git ignores) when it is absent, builds the native stand-ins of kernel32 and
 # shlwapi when needed, and exports the variables the program runs with under Mono.
 # DIR holds: the Mono registry (the product's keys, the SQL Server instance COMPASS20 in the layout
@@ -9,7 +10,7 @@
 # tables); the logins sa, compassuser (no server rights; reads and writes CompassDB) and
 # reportuser (only reads CompassDB); and the Fixed2k ODBC DSN (SQLite through unixODBC).
 stubs=$(cd "$(dirname "${BASH_SOURCE[0]}")" && pwd)
-env_dir=$(realpath -m "${1:-$stubs/../.env}")
+env_dir=$(realpath -m "${1:-${COMPASS_ENV:-$stubs/../.env}}")
 
 if [ ! -d "$env_dir" ]; then
     host=$(hostname)

@@ -131,13 +131,21 @@ Friend Module Program
     End Function
 
     ''' <summary>
-    ''' Runs the built program with the arguments and waits for it to end; gives its exit code.
+    ''' Runs the program with the arguments through the start command, and waits for it to end;
+    ''' gives its exit code.
     ''' </summary>
     Public Function RunProgram(ParamArray args() As String) As Integer
-        Dim start As New ProcessStartInfo("mono", """" & GetType(Form1).Assembly.Location & """ " & String.Join(" ", args.Select(Function(a) """" & a & """")))
+        Dim root = AppContext.BaseDirectory
+        While Not File.Exists(IO.Path.Combine(root, "stubs", "start.sh"))
+            root = IO.Path.GetDirectoryName(root.TrimEnd(IO.Path.DirectorySeparatorChar))
+        End While
+        Dim start As New ProcessStartInfo("bash", """" & IO.Path.Combine(root, "stubs", "start.sh") & """ " & String.Join(" ", args.Select(Function(a) """" & a & """")))
         start.UseShellExecute = False
+        start.RedirectStandardError = True
         Using p = Process.Start(start)
+            Dim e = p.StandardError.ReadToEnd()
             Assert.True(p.WaitForExit(60000), "the program did not end")
+            If p.ExitCode <> 0 Then Throw New Exception(e)
             Return p.ExitCode
         End Using
     End Function
