@@ -1,8 +1,8 @@
 # The installed environment that the program reads on a Windows machine where the product is
-# installed, made of stand-ins. Source it: `. stubs/env.sh [DIR]` creates DIR (default: $COMPASS_ENV
-# if set, else .env in
-# the checkout, which git ignores) when it is absent, builds the native stand-ins of kernel32 and
-# shlwapi when needed, and exports the variables the program runs with under Mono.
+# installed, made of stand-ins. Source it: `. stubs/env.sh [DIR]` creates DIR (default:
+# $COMPASS_ENV if set, else .env in the checkout, which git ignores) when it is absent, builds the
+# native stand-ins of kernel32 and shlwapi when needed, and exports the variables the program runs
+# with under Mono.
 # DIR holds: the Mono registry (the product's keys, the SQL Server instance COMPASS20 in the layout
 # of stubs/ADODB/SqlServer.vb, the DSN details of the active database); the install path with its
 # Database folder, the stored connection string and an upgrade script; the Windows folder with
