@@ -37,12 +37,12 @@ Namespace ADODB
             End Get
         End Property
 
-        Public Sub Open(Optional ByVal ConnectionString As String = "", Optional ByVal UserID As String = "", Optional ByVal Password As String = "", Optional ByVal Options As Integer = -1)
+        Public Sub Open(Optional ByVal ConnectionString As String = "")
             If ConnectionString <> "" Then Me.ConnectionString = ConnectionString
             Session = SqlServerStandIn.Server.Connect(Me.ConnectionString)
         End Sub
 
-        Public Function Execute(ByVal CommandText As String, Optional ByRef RecordsAffected As Object = Nothing, Optional ByVal Options As Integer = -1) As Recordset
+        Public Function Execute(ByVal CommandText As String) As Recordset
             Return Recordset.FromResult(OpenSession().Execute(CommandText, Nothing))
         End Function
 
@@ -77,7 +77,7 @@ Namespace ADODB
         ''' <summary>
         ''' Opens the rows of the statement; a statement that returns none leaves it closed.
         ''' </summary>
-        Public Sub Open(ByVal Source As Object, ByVal ActiveConnection As Object, Optional ByVal CursorType As Integer = -1, Optional ByVal LockType As Integer = -1, Optional ByVal Options As Integer = -1)
+        Public Sub Open(ByVal Source As Object, ByVal ActiveConnection As Object)
             Dim conn As Connection = TryCast(ActiveConnection, Connection)
             If conn Is Nothing Then
                 conn = New Connection
