@@ -120,10 +120,11 @@ Namespace SqlServerStandIn
             Me.SysAdmin = sysAdmin
             Me.Database = database
             Dim file = DatabaseFile(database)
-            If file Is Nothing OrElse Not (sysAdmin OrElse IsMaster() OrElse HasRole(file, login, "%")) Then
+            If file IsNot Nothing Then Conn = OpenFile(file)
+            If file Is Nothing OrElse Not (sysAdmin OrElse IsMaster() OrElse HasRole("%")) Then
+                Conn?.Close()
                 Throw Server.Failure("Cannot open database """ & database & """ requested by the login. The login failed.")
             End If
-            Conn = OpenFile(file)
             If Not IsMaster() Then Run(Conn, "ATTACH DATABASE ? AS master", MasterFile())
             Run(Conn, "CREATE TEMP VIEW sysobjects AS SELECT name, CASE type WHEN 'table' THEN 'U' ELSE 'V' END AS xtype FROM main.sqlite_master WHERE type IN ('table', 'view')")
         End Sub
@@ -158,10 +159,8 @@ Namespace SqlServerStandIn
         ''' <summary>
         ''' Whether the login is a user of the database with a role that matches (LIKE) the pattern.
         ''' </summary>
-        Private Shared Function HasRole(ByVal file As String, ByVal login As String, ByVal role As String) As Boolean
-            Using c = OpenFile(file)
-                Return Run(c, "SELECT COUNT(*) FROM sqlite_master WHERE name = 'sysusers'") > 0 AndAlso Run(c, "SELECT COUNT(*) FROM sysusers WHERE name = ? COLLATE NOCASE AND role LIKE ?", login, role) > 0
-            End Using
+        Private Function HasRole(ByVal role As String) As Boolean
+            Return Run(Conn, "SELECT COUNT(*) FROM main.sqlite_master WHERE name = 'sysusers'") > 0 AndAlso Run(Conn, "SELECT COUNT(*) FROM main.sysusers WHERE name = ? COLLATE NOCASE AND role LIKE ?", Login, role) > 0
         End Function
 
         ''' <summary>
@@ -212,7 +211,7 @@ Namespace SqlServerStandIn
             End If
 
             sql = Regex.Replace(sql, "IS_SRVROLEMEMBER\s*\(\s*N?'[^']*'\s*\)", If(SysAdmin, "1", "0"), o)
-            sql = Regex.Replace(sql, "IS_MEMBER\s*\(\s*N?'([^']*)'\s*\)", Function(r) If(SysAdmin OrElse HasRole(DatabaseFile(Database), Login, r.Groups(1).Value), "1", "0"), o)
+            sql = Regex.Replace(sql, "IS_MEMBER\s*\(\s*N?'([^']*)'\s*\)", Function(r) If(SysAdmin OrElse HasRole(r.Groups(1).Value), "1", "0"), o)
             sql = Regex.Replace(sql, "SERVERPROPERTY\s*\(\s*N?'edition'\s*\)", "'" & Edition.Replace("'", "''") & "'", o)
             sql = Regex.Replace(sql, "\bmaster\.dbo\.", If(IsMaster(), "", "master."), o)
             sql = Regex.Replace(sql, "\bdbo\.", "", o)
