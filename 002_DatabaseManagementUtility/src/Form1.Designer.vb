@@ -573,8 +573,8 @@ Partial Class Form1
 		'chkLocal
 		'
 		Me.chkLocal.BackColor = System.Drawing.Color.Transparent
-		Me.chkLocal.Checked = True
 		Me.chkLocal.CheckState = System.Windows.Forms.CheckState.Checked
+		Me.chkLocal.Checked = True
 		Me.chkLocal.Cursor = System.Windows.Forms.Cursors.Default
 		Me.chkLocal.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
 		Me.chkLocal.ForeColor = System.Drawing.SystemColors.ControlText

@@ -19,6 +19,8 @@ Public Class JobTests
             Assert.Equal("compassuser", program.Form.LabelUserName.Text)
             Assert.Equal("CompassDB", program.Form.LabelDB.Text)
             Assert.True(program.Form.rdoRestoreDB.Enabled)
+            Assert.Equal(RunningForm.Server, program.Form.cmbServer.Text)
+            Assert.Equal("sa", program.Form.txtUserName.Text)
         End Using
     End Sub
 
