@@ -52,7 +52,7 @@ LINE:   If Isadmin = True Then
             Me.Close()
         Else
             MessageBox.Show("You dont have admin access to do migration from Access to SQL", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-            If con.State = ConnectionState.Open Then
+            If con IsNot Nothing AndAlso con.State = ConnectionState.Open Then
                 con.Close()
             End If
             Me.Close()

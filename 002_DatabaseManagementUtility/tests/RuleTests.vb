@@ -104,4 +104,16 @@ Public Class RuleTests
             key.SetValue("InstallationType", "Server")
         End Try
     End Sub
+
+    <Fact>
+    Public Sub AccessLoginThatCannotBeCheckedIsRefusedAndClosesTheDialog()
+        frmlogin.accessPath = EnvironmentFolder
+        Using messages As New AnsweredMessages, login As New frmlogin
+            login.Show()
+            login.OK.PerformClick()
+            Assert.Equal("You dont have admin access to do migration from Access to SQL", messages.Last)
+            Assert.False(login.Isadmin)
+            Assert.False(login.Visible)
+        End Using
+    End Sub
 End Class
