@@ -336,7 +336,7 @@ Line1:
     Public Sub getSQLSerInstancePath()
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "getSQLSerInstancePath In ")
         Dim SerInstace As String = objClsCommon.GetInstanceName(strServName)
-        GetServerDataPath(SerInstace)
+        lbDbPath.Text = GetServerDataPath(SerInstace)
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "getSQLSerInstancePath Out ")
     End Sub
     ''' <summary>

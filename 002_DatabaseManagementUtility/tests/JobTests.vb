@@ -153,4 +153,12 @@ Public Class JobTests
             Assert.Equal("The following files are missing in the folder " & folder & "." & vbCrLf & vbCrLf & "E20001.mdb" & vbCrLf & "System.mda ", program.Last)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub AttachPanelShowsTheDataFolderOfTheChosenInstance()
+        Using program As New RunningForm
+            program.Form.rdAttachDB.Checked = True
+            Assert.Equal(IO.Path.Combine(EnvironmentFolder, "MSSQL", "Data"), program.Form.lbDbPath.Text)
+        End Using
+    End Sub
 End Class
