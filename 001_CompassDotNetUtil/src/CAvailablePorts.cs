@@ -14,8 +14,7 @@ namespace CompassDotNetUtil
     {
         private string strPort;
         /// <summary>
-        /// The list is never cleared, so each call to ListAvailablePorts adds to the names gathered
-        /// by earlier calls on the same instance.
+        /// The names found by the last call to ListAvailablePorts, which starts the list afresh.
         /// </summary>
         private ArrayList arrPorts = new ArrayList();
         /// <summary>
@@ -75,6 +74,7 @@ namespace CompassDotNetUtil
         {
             try
             {
+                this.arrPorts.Clear();
                 if(bIncludeVirtPorts)
                 {
                     string[] ListPorts=SerialPort.GetPortNames();
@@ -91,8 +91,10 @@ namespace CompassDotNetUtil
                 }
                 else
                 {
-                    ManagementObjectSearcher mos = new ManagementObjectSearcher(@"root\cimv2", "SELECT * FROM Win32_PnPEntity");
-                    foreach (ManagementObject mj in mos.Get())
+                    using (ManagementObjectSearcher mos = new ManagementObjectSearcher(@"root\cimv2", "SELECT * FROM Win32_PnPEntity"))
+                    using (ManagementObjectCollection moc = mos.Get())
+                    foreach (ManagementObject mj in moc)
+                    using (mj)
                     {
                         // Some devices report no Name, and skipping them avoids calling ToString
                         // on null.

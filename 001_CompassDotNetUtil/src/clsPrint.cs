@@ -16,18 +16,20 @@ namespace CompassDotNetUtil
         /// <returns>The name of the printer selected from the form</returns>
         private string ShowPrintDlg()
         {
-            PrintDialog pd = new PrintDialog();
-            // This preselects the printer from the last value set, and an empty or unset name
-            // leaves the dialog with no chosen printer.
-            pd.PrinterSettings.PrinterName = strDefPrinter;
-            if (pd.ShowDialog() == System.Windows.Forms.DialogResult.OK)
+            using (PrintDialog pd = new PrintDialog())
             {
-                return pd.PrinterSettings.PrinterName;
-            }
-            else
-            {
-                // An empty string means the user cancelled or closed the dialog.
-                return "";
+                // This preselects the printer from the last value set, and an empty or unset name
+                // leaves the dialog with no chosen printer.
+                pd.PrinterSettings.PrinterName = strDefPrinter;
+                if (pd.ShowDialog() == System.Windows.Forms.DialogResult.OK)
+                {
+                    return pd.PrinterSettings.PrinterName;
+                }
+                else
+                {
+                    // An empty string means the user cancelled or closed the dialog.
+                    return "";
+                }
             }
         }
 
