@@ -379,9 +379,10 @@ ErrorHandler:
         ' strDefault when no translation is found.
         retval = Internationalization.I18N(strKey, strDefault)
 
+ExitHandler: 
+        ' The caller's module and section are put back on every path, errors included.
         m_strModuleName = strOldModuleTagName
 		m_strSpecificSection = strOldSectionTagName
-ExitHandler: 
         i18N_INI_Get = retval
         Exit Function
 
@@ -823,7 +824,8 @@ ErrorHandler:
 
         ' Set output string
         ' See if Upper Case required
-        If Not nDataType = STRINGTYPE Then
+        ' Strings change case only for %S; other types are uppercased or lowercased.
+        If Not nDataType = STRINGTYPE Or bUpperCase Then
             If bUpperCase Then
                 vTempValue = UCase(vTempValue)
             Else
