@@ -480,22 +480,21 @@ Partial Friend Class Form1
                 ' Files are checked again because one may be removed between listing and reading.
                 If IO.File.Exists(strFilePath) Then
                     Dim strReader As New IO.StreamReader(strFilePath)
-                    Do While Not strReader.EndOfStream
+                    ' Each batch between lines that hold only GO is sent as one command, so a
+                    ' statement may span several lines.
+                    For Each strBatch As String In System.Text.RegularExpressions.Regex.Split(strReader.ReadToEnd(), "^\s*GO\s*$", System.Text.RegularExpressions.RegexOptions.Multiline Or System.Text.RegularExpressions.RegexOptions.IgnoreCase)
                         Try
                             ' DoEvents keeps the form responsive while long script folders run.
                             Application.DoEvents()
-                            ' Each line is sent as its own command. A statement spread over
-                            ' several lines, or a batch separator, fails line by line instead of
-                            ' running as a whole.
-                            DbADOconnection.Execute(strReader.ReadLine())
+                            If Trim(strBatch) <> "" Then DbADOconnection.Execute(strBatch)
                         Catch ex As Exception
-                            ' An error on one line is reported and logged, and execution continues
-                            ' with the next line. One script can therefore raise many messages and
+                            ' An error in one batch is reported and logged, and execution continues
+                            ' with the next batch. One script can therefore raise many messages and
                             ' leave partial changes.
                             System.Windows.Forms.MessageBox.Show("Error in executing sql script :- " & strFilePath & " on database..." & vbCrLf & ex.Message, UTILITY_NAME, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
                             My.Application.Log.WriteEntry(Now.ToString & "  ::  Error in " & strFilePath & " :- " & ex.Message)
                         End Try
-                    Loop
+                    Next
                     strReader.Close()
                 End If
             Next

@@ -249,10 +249,9 @@ Partial Friend Class Form1
                             ' characters such as ';' or '\' in it are not taken as delimiters.
                             strDBConnection = strProvider & "server={" & strServerPortNum + "};Trusted_Connection=yes;database=" & Databasename
                         Else
-                            ' The ini entry always names the login sa, whatever user name was
-                            ' typed. The password is not put in the ini; it goes encoded to the
-                            ' registry below.
-                            strDBConnection = strProvider & "server={" & strServerPortNum + "};Trusted_Connection=no;uid=sa;database=" & Databasename
+                            ' The ini entry names the typed login. The password is not put in the
+                            ' ini; it goes encoded to the registry below.
+                            strDBConnection = strProvider & "server={" & strServerPortNum + "};Trusted_Connection=no;uid=" & Trim(txtUserName.Text) & ";database=" & Databasename
 
                             ' update password in its registry as it changes during every system format (system refresh)
                             regedtKeysur = My.Computer.Registry.LocalMachine.CreateSubKey(REGPATH_FLEX_PASSWORD)
@@ -382,7 +381,7 @@ ErrHnd:
       txtMdfFilePath.Clear()
       txtLdfFilePath.Clear()
       txtDbName.Clear()
-      strServName = cmbServer.SelectedItem.ToString()
+      strServName = Convert.ToString(cmbServer.SelectedItem)
       If strServName.Length = 0 Then
         If Not bSilent Then
           MessageBox.Show("Unable to fetch SQL Server and instance")

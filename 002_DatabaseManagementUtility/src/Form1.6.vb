@@ -182,11 +182,13 @@ Partial Friend Class Form1
 
         Catch ex As Exception
             My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "Exception caught :: " & ex.Message)
+            ' The caller must not report the update as done.
+            Throw
+        Finally
+            ' The form is re-enabled on success and on failure.
+            lblPleaseWait.Visible = False
+            Me.Enabled = True
         End Try
-        ' This is reached on success and on failure, because the Catch above handles every
-        ' exception. The form is always re-enabled, and the caller gets no error indication.
-        lblPleaseWait.Visible = False
-        Me.Enabled = True
         My.Application.Log.WriteEntry(Now.ToString & "  ::  UpdateDatabase Out ")
     End Sub
 
@@ -323,9 +325,9 @@ Partial Friend Class Form1
                         exepath_migration = GetCompass20InstallPath() & "\EXE\AccessToSQLMigration.exe"
                         If File.Exists(exepath_migration) = True Then
                             If chkWinAuth.Checked = True Then
-                                args = "/server=" & cmbServer.Text & " /user=" & txtUserName.Text & " /password=" & txtPassword.Text & " /database=" & strDatabaseName & " /source=" & strAccessDBPath & " /AuthenticationType=WINDOWS"
+                                args = "/server=" & cmbServer.Text & " /user=" & txtUserName.Text & " /password=" & txtPassword.Text & " /database=" & strDatabaseName & " /source=""" & strAccessDBPath & """ /AuthenticationType=WINDOWS"
                             ElseIf chkSqlAuth.Checked = True Then
-                                args = "/server=" & cmbServer.Text & " /user=" & txtUserName.Text & " /password=" & txtPassword.Text & " /database=" & strDatabaseName & " /source=" & strAccessDBPath & " /AuthenticationType=SQL"
+                                args = "/server=" & cmbServer.Text & " /user=" & txtUserName.Text & " /password=" & txtPassword.Text & " /database=" & strDatabaseName & " /source=""" & strAccessDBPath & """ /AuthenticationType=SQL"
                             End If
                             objClsCommon.LaunchAppAndWait(exepath_migration, args)
 

@@ -321,7 +321,7 @@ Line1:
             ' Setting this raises ChkLDFInclude_CheckedChanged only when the value changes, so the
             ' LDF controls reappear if the box was cleared earlier.
             ChkLDFInclude.Checked = True
-            strServName = cmbServer.SelectedItem.ToString
+            strServName = Convert.ToString(cmbServer.SelectedItem)
             If strServName.Length = 0 Then
                 MessageBox.Show("Unable to fetch SQL Server and instance")
             Else

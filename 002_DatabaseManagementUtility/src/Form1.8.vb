@@ -103,7 +103,7 @@ Partial Friend Class Form1
                     If bTrustConnect Then
                         strOdbcSetting = strProvider & "server={" & strServer & "};Trusted_Connection=yes;database=" & strDatabase
                     Else
-                        strOdbcSetting = strProvider & "server={" & strServer & "};Trusted_Connection=no;uid=sa;database=" & strDatabase
+                        strOdbcSetting = strProvider & "server={" & strServer & "};Trusted_Connection=no;uid=" & strUser & ";database=" & strDatabase
 
                         Dim RegKey As RegistryKey
 

@@ -328,6 +328,7 @@ ErrorRoutine:
         Dim SvrDataPath As String
         Dim Arg As String
         Dim CompactEXE As String
+        Dim bIsfailed As Boolean = False
 
         strConnString = GetConnectionString(strServer, strUser, strPass, strTrust)
         rsRestore = New ADODB.Recordset
@@ -344,7 +345,7 @@ ErrorRoutine:
                 ' folder, including hidden and system files, quietly, and continues past errors.
                 ' SQL Server refuses compressed files for a writable database, so this runs before
                 ' the restore.
-                strCmdArgs = " /u /s:" & SvrDataPath & " /a /q /i"
+                strCmdArgs = " /u /s:""" & SvrDataPath & """ /a /q /i"
                 My.Application.Log.WriteEntry(Now.ToString() & "  ::  before calling LaunchAppAndWait")
                 LaunchAppAndWait(CompactEXE, strCmdArgs)
                 strRestoreQry = "RESTORE FILELISTONLY FROM DISK = '" & Replace(strBakFilePath, "'", "''") & "'"
@@ -371,7 +372,9 @@ ErrorRoutine:
                                 "WITH FILE=1, MOVE '" & Replace(strDataFileName, "'", "''") & "' TO '" & Replace(strDataFilePath, "'", "''") & "'," & _
                                 "MOVE '" & Replace(strLogFileName, "'", "''") & "' TO '" & Replace(strLogFilePath, "'", "''") & "',NOUNLOAD, STATS = 10"
                 My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & strRestoreQry)
-                ExecuteSQLQuery(strRestoreQry, strConnString, True)
+                ' A failed RESTORE is reported by ExecuteSQLQuery and comes back through bIsfailed.
+                ExecuteSQLQuery(strRestoreQry, strConnString, True, bIsfailed)
+                If bIsfailed Then GoTo ErrorRoutine
                 bRestoreDB = True
                 My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & "Restore Successfully completed")
 
@@ -379,7 +382,7 @@ ErrorRoutine:
                 My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & Err.Number.ToString() & " " & Err.Description.ToString() & " " & ex.Message.ToString(), TraceEventType.Error)
                 If ex.Message.Contains("The file must be decompressed") = True And ex.Message.Contains("is compressed but does not reside in a read-only database or filegroup") = True Then
                     Arg = "compact.exe"
-                    strCmdArgs = " /u /s:" & SvrDataPath & " /a /q /i"
+                    strCmdArgs = " /u /s:""" & SvrDataPath & """ /a /q /i"
                     LaunchAppAndWait(Arg, strCmdArgs)
                     ' Continue Do reruns the whole sequence from the top, including the
                     ' FILELISTONLY query.

@@ -19,6 +19,8 @@ Public Class CommandLineTests
         ChangeActiveDatabase("OtherDB")
         Assert.Equal("DSN=SQLCompass;UID=sa;PWD=" & RunningForm.SA_PASSWORD & ";DATABASE=OtherDB;SERVER=" & RunningForm.Server & ";", New ODBCUtil.ODBCUtil().ReadConnectionString(0))
         Assert.Equal("OtherDB", StoredRegistryValue(DSN_KEY, "Database"))
+        Assert.Equal(0, RunProgram("/s", "/server=" & RunningForm.Server, "/database=CompassDB", "/userid=compassuser", "/pwd=compass123"))
+        Assert.Contains("Trusted_Connection=no;uid=compassuser;database=CompassDB", File.ReadAllText(IO.Path.Combine(EnvironmentFolder, "Windows", "Frontshell.ini")))
     End Sub
 
     <Fact>

@@ -39,6 +39,12 @@ Public Class JobTests
             program.Click(form.Butforfun)
             Assert.StartsWith("Current SQL user does not have sufficient privilege", program.Last)
 
+            program.FetchDatabases("compassuser", "compass123")
+            form.cmbDatabase.Text = "CompassDB"
+            program.Click(form.Butforfun)
+            Assert.Equal("Database changed successfully", program.Last)
+            Assert.Contains("Trusted_Connection=no;uid=compassuser;database=CompassDB", File.ReadAllText(IO.Path.Combine(EnvironmentFolder, "Windows", "Frontshell.ini")))
+
             program.FetchDatabases("sa", RunningForm.SA_PASSWORD)
             form.cmbDatabase.Text = "CompassDB"
             program.Click(form.Butforfun)
@@ -72,6 +78,8 @@ Public Class JobTests
         Dim name = "Restored" & Now.ToString("HHmmssfff")
         Using program As New RunningForm
             Dim form = program.Form
+            Assert.False(New ClsCommon().RestoreDatabase(RunningForm.Server, "compassuser", "compass123", "No", name, backup, EnvironmentFolder & "\CompassDataBase"))
+            Assert.EndsWith("CREATE DATABASE permission denied in database 'master'.", program.Last)
             program.Answer = DialogResult.No
             form.rdoRestoreDB.Checked = True
             form.Backup_fileList.SelectedItem = IO.Path.GetFileName(backup)
@@ -134,6 +142,15 @@ Public Class JobTests
             Assert.Equal("SQL script ran successfully", program.Last)
         End Using
         Assert.Equal(New Object() {7L}, Query("OtherDB", "SELECT x FROM " & table))
+
+        Dim folder = IO.Path.Combine(EnvironmentFolder, "Scripts" & table)
+        Directory.CreateDirectory(folder)
+        File.WriteAllText(IO.Path.Combine(folder, "a.sql"), "UPDATE " & table & vbCrLf & "SET x = 8" & vbCrLf & vbCrLf & "GO" & vbCrLf & "INSERT INTO " & table & vbCrLf & "VALUES (9)" & vbCrLf)
+        Using program As New RunningForm
+            CallForm1(program.Form, "RunBrowsedSQLScripts", {RunningForm.Server, "sa", RunningForm.SA_PASSWORD, "No", "OtherDB", False, folder})
+            Assert.Equal("Done !", program.Last)
+        End Using
+        Assert.Equal(New Object() {8L, 9L}, Query("OtherDB", "SELECT x FROM " & table & " ORDER BY x"))
     End Sub
 
     <Fact>
@@ -159,6 +176,13 @@ Public Class JobTests
         Using program As New RunningForm
             program.Form.rdAttachDB.Checked = True
             Assert.Equal(IO.Path.Combine(EnvironmentFolder, "MSSQL", "Data"), program.Form.lbDbPath.Text)
+        End Using
+        Using program As New RunningForm
+            ' Cleared, the box lists the network's servers, which this machine has none of.
+            If Not program.Form.chkLocal.Checked Then program.ClickCheckBox(program.Form.chkLocal)
+            program.ClickCheckBox(program.Form.chkLocal)
+            program.Form.rdAttachDB.Checked = True
+            Assert.Equal("Unable to fetch SQL Server and instance", program.Last)
         End Using
     End Sub
 End Class
