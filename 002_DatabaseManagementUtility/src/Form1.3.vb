@@ -69,7 +69,7 @@ Partial Friend Class Form1
             End If
 
             ' The edition check is skipped when the backup option is ticked.
-            If Not chkBackUpDB.Checked And objClsCommon.IsMSDE(cmbServer.Text, txtUserName.Text, txtPassword.Text, TrustConnect) Then
+            If Not chkBackUpDB.Checked And objClsCommon.IsMSDE(strServName, txtUserName.Text, txtPassword.Text, TrustConnect) Then
                 ' If MSDE
                 MessageBox.Show("You are trying to Connect to MSDE for which Compass is not supported." & vbCrLf & "Please provide different SQL Server to proceed.", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
             ElseIf Not chkWinAuth.Checked And Trim(txtUserName.Text) = Nothing Then
@@ -102,6 +102,7 @@ Partial Friend Class Form1
 
         Catch eX As Exception
             My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString & " " & eX.Message.ToString, TraceEventType.Error)
+            MessageBox.Show(objClsCommon.FormatErrorMessage(eX.Message), UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
         My.Application.Log.WriteEntry(Now.ToString & "  ::  cmdConnect_Click OUT ")
@@ -228,9 +229,10 @@ Partial Friend Class Form1
             End If
             My.Application.Log.WriteEntry(Now.ToString & "  ::  Log file registry path not found", TraceEventType.Error)
 
+        Else
+            ' Entries written before this line go to the default log location.
+            My.Application.Log.DefaultFileLogWriter.CustomLocation = strPath
         End If
-        ' Entries written before this line go to the default log location.
-        My.Application.Log.DefaultFileLogWriter.CustomLocation = strPath
         Dim strInstallationType As String
         strInstallationType = My.Computer.Registry.LocalMachine.OpenSubKey(REGPATH_COMPASSINSTALLATION).GetValue("InstallationType")
         strCompassPath = GetCompass20InstallPath()

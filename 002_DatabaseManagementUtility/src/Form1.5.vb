@@ -95,20 +95,19 @@ Partial Friend Class Form1
 			Me.Cursor = Cursors.Default
 		Catch ex As Exception
 			Me.Cursor = Cursors.Default
-			' Errors reaching here are only logged. No message is shown to the user.
 			My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  " & VB.Err.Number.ToString & " " & VB.Err.Description.ToString() & " " & ex.Message.ToString(), TraceEventType.Error)
+			MessageBox.Show(objClsCommon.FormatErrorMessage(ex.Message), UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
 		End Try
 		My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  Butforfun_Click_1 OUT ")
 	End Sub
 	Private Sub cmdChangeDB_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  cmdChangeDB_Click In ")
 		blnCalledFromMigration = False
-        ' The port-qualified name is used for the compatibility check and the change. The MSDE
-        ' check below gets the raw combo text.
+        ' The port-qualified name is used for the MSDE and compatibility checks and the change.
         Dim servername As String = GetServerWithPort()
 
 		If Trim(cmbDatabase.Text) <> vbNullString Then
-			If objClsCommon.IsMSDE(cmbServer.Text, txtUserName.Text, txtPassword.Text, TrustConnect) = True Then
+			If objClsCommon.IsMSDE(servername, txtUserName.Text, txtPassword.Text, TrustConnect) = True Then
 				MessageBox.Show("You are trying to Connect to MSDE for which Compass is not supported." & vbCrLf & "Please provide different SQL Server to proceed.", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
 				Exit Sub
 			Else
@@ -341,7 +340,7 @@ ErrHnd:
             Case Else
                 ' Any other error is raised to the caller, unless the tool runs silently. In that
                 ' case it is only logged and the routine exits through L0.
-                If Not bSilent Then Err.Raise(Err.Number, Err.Source)
+                If Not bSilent Then Err.Raise(Err.Number, Err.Source, Err.Description)
         End Select
         GoTo L0
     End Sub

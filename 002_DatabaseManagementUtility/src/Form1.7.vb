@@ -38,6 +38,7 @@ Partial Friend Class Form1
         Catch ex As Exception
             ' An error ends the method here without the "Out" log entry.
             My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number & " " & Err.Description & "  " & ex.Message)
+            MessageBox.Show(ex.Message, UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
             Exit Sub
         End Try
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "PurgeDB Out ")
