@@ -258,6 +258,7 @@ Partial Friend Class Form1
                             ' CreateSubKey opens the key or creates it, and writing under HKLM
                             ' needs administrative rights.
                             regedtKeysur.SetValue("avark", strEncodedPwd, Microsoft.Win32.RegistryValueKind.ExpandString)
+                            regedtKeysur.Close()
 
                         End If
                         ret = WritePrivateProfileString("SETTINGS", "Database Connection", strDBConnection, strFrontshellinipath)
@@ -308,6 +309,7 @@ Partial Friend Class Form1
                     LabelServerName.Text = Trim(cmbServer.Text)
                     LabelUserName.Text = Trim(txtUserName.Text)
                     LabelDB.Text = Databasename
+                    connObj.Close()
                 End If
             Else
                 MessageBox.Show(MSG_INSUFFICIENT_USER_PRIVILEGE, UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -146,6 +146,7 @@ Partial Friend Class Form1
                 While srSQLFiles.EndOfStream() = False
                     strFileNames.Add(srSQLFiles.ReadLine())
                 End While
+                srSQLFiles.Close()
             End If
 
             serverInstanceName = objClsCommon.GetInstanceName(strServer)
@@ -356,8 +357,8 @@ Partial Friend Class Form1
                                 My.Application.Log.WriteEntry(Now.ToString & "  ::  Database updated Successfully", TraceEventType.Information)
                             End If
                             MessageBox.Show("Done !!!", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Information)
-                            EnableControlsForMigration()
                         End If
+                        EnableControlsForMigration()
                     End If
                 End If
             End If

@@ -110,6 +110,7 @@ Partial Friend Class Form1
                         RegKey = My.Computer.Registry.LocalMachine.CreateSubKey(REGPATH_FLEX_PASSWORD)
                         strPwd = EncodeSQLPwd(Trim(txtPassword.Text))
                         RegKey.SetValue("avark", strPwd, RegistryValueKind.ExpandString)
+                        RegKey.Close()
                     End If
                     strCon = WritePrivateProfileString("SETTINGS", "Database Connection", strOdbcSetting, strFrontShell)
                 End If
@@ -159,6 +160,7 @@ Partial Friend Class Form1
                     My.Application.Log.WriteEntry(Now.ToString & "  ::  Write Confile Odbc")
                     objClsCommon.LaunchAppAndWait(strODBC, OdbcConnectionStr)
                 End If
+                connObj.Close()
 
             End If
         Else

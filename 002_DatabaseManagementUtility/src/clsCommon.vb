@@ -666,6 +666,7 @@ ErrorRoutine:
 
         Try
             inConn.Open(strConnString)
+            inConn.Close()
             blnReturn = True
             My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & EXMNAME & " Out")
         Catch ex As Exception
@@ -720,6 +721,7 @@ ErrorRoutine:
         ' The label sits above Open, so the handler's GoTo retries the open with the rewritten
         ' string.
         tmpConn.Open(strConn_in)
+        tmpConn.Close()
         tmpConn = Nothing
         getProperConnectionString = strConn_in
         Exit Function
@@ -800,9 +802,9 @@ ErrHandler:
 
         If rsDbExists.State > 0 Then
             rsDbExists.MoveFirst()
+            rsDbExists.Close()
         End If
 
-        rsDbExists.Close()
         GetUserPrevilage = True
 
         My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & EXMNAME & " Out")
