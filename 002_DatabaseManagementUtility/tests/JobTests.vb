@@ -178,9 +178,7 @@ Public Class JobTests
             Assert.Equal(IO.Path.Combine(EnvironmentFolder, "MSSQL", "Data"), program.Form.lbDbPath.Text)
         End Using
         Using program As New RunningForm
-            ' Cleared, the box lists the network's servers, which this machine has none of.
-            If Not program.Form.chkLocal.Checked Then program.ClickCheckBox(program.Form.chkLocal)
-            program.ClickCheckBox(program.Form.chkLocal)
+            program.ListNetworkServers()
             program.Form.rdAttachDB.Checked = True
             Assert.Equal("Unable to fetch SQL Server and instance", program.Last)
         End Using

@@ -66,15 +66,19 @@ Friend Class RunningForm
     End Sub
 
     ''' <summary>
+    ''' Clears "List Only Local SQL Servers" by a click, which lists the network's servers instead
+    ''' (none on this machine) and lets a server be typed.
+    ''' </summary>
+    Public Sub ListNetworkServers()
+        If Not Form.chkLocal.Checked Then ClickCheckBox(Form.chkLocal)
+        ClickCheckBox(Form.chkLocal)
+    End Sub
+
+    ''' <summary>
     ''' Types the server and a SQL login and presses Fetch Databases; gives the names listed.
     ''' </summary>
     Public Function FetchDatabases(ByVal user As String, ByVal password As String, Optional ByVal serverName As String = Nothing) As List(Of String)
-        ' A server can be typed once "List Only Local SQL Servers" is cleared by a click, which
-        ' lists the network's servers instead.
-        If Form.chkLocal.Enabled Then
-            If Not Form.chkLocal.Checked Then ClickCheckBox(Form.chkLocal)
-            ClickCheckBox(Form.chkLocal)
-        End If
+        If Form.chkLocal.Enabled Then ListNetworkServers()
         Form.cmbServer.Text = If(serverName, Server)
         Click(Form.chkSqlAuth)
         Form.txtUserName.Text = user
