@@ -102,7 +102,7 @@ Partial Friend Class Form1
             ' required when SQL Server authentication is chosen.
             If cmbServer.Text = Nothing Then
                 System.Windows.Forms.MessageBox.Show("Please select the Server Name", UTILITY_NAME, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
-            ElseIf txtUserName.Text = Nothing And chkSqlAuth.Checked = True Then
+            ElseIf txtUserName.Text = Nothing And rdoSqlAuth.Checked = True Then
                 System.Windows.Forms.MessageBox.Show("Please enter the Login ID", UTILITY_NAME, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
             ElseIf cmbDatabase.Text = Nothing Then
                 System.Windows.Forms.MessageBox.Show("Please select the Database Name", UTILITY_NAME, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
@@ -151,7 +151,7 @@ Partial Friend Class Form1
 
                 If cmbServer.Text = Nothing Then
                     System.Windows.Forms.MessageBox.Show("Please select the Server Name", UTILITY_NAME, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
-                ElseIf txtUserName.Text = Nothing And chkSqlAuth.Checked = True Then
+                ElseIf txtUserName.Text = Nothing And rdoSqlAuth.Checked = True Then
                     System.Windows.Forms.MessageBox.Show("Please enter the Login ID", UTILITY_NAME, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
                 ElseIf RestoreDBname.Text = Nothing Then
                     System.Windows.Forms.MessageBox.Show("Please enter the DataBase name", UTILITY_NAME, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Warning)
@@ -183,7 +183,7 @@ Partial Friend Class Form1
                             ' Compatibility is checked only after a successful restore. The user
                             ' is offered to switch to the database only when this check passes,
                             ' otherwise it stays restored but inactive.
-                            bIsCompatibleDB = IsCompatibleDatabase(Trim(cmbServer.Text), Trim(RestoreDBname.Text), Trim(txtUserName.Text), Trim(txtPassword.Text), chkWinAuth.Checked)
+                            bIsCompatibleDB = IsCompatibleDatabase(Trim(cmbServer.Text), Trim(RestoreDBname.Text), Trim(txtUserName.Text), Trim(txtPassword.Text), rdoWinAuth.Checked)
                             If bIsCompatibleDB = True Then
                                 If System.Windows.Forms.MessageBox.Show("Restored database successfully.Press Yes to use this database as an active database. ", UTILITY_NAME, System.Windows.Forms.MessageBoxButtons.YesNo, System.Windows.Forms.MessageBoxIcon.Information) = System.Windows.Forms.DialogResult.Yes Then ' User chose Yes. 
                                     ChangeDatabase(Trim(RestoreDBname.Text), Trim(cmbServer.Text))
@@ -230,14 +230,14 @@ Partial Friend Class Form1
     ''' unchecked, so each branch requires the sender to be checked. Branches are chosen by the
     ''' button's Text, so renaming a button breaks its branch.
     ''' </summary>
-    Private Sub ChangeDB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdoRestoreDB.CheckedChanged, rdoChangeDB.CheckedChanged, chkBackUpDB.CheckedChanged, rdDeleteDB.CheckedChanged, rdoSecure.CheckedChanged
-        My.Application.Log.WriteEntry(Now.ToString & "  ::  ChangeDB_Click In ")
+    Private Sub rdoOperation_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdoRestoreDB.CheckedChanged, rdoChangeDB.CheckedChanged, rdoBackUpDB.CheckedChanged, rdDeleteDB.CheckedChanged, rdoSecure.CheckedChanged
+        My.Application.Log.WriteEntry(Now.ToString & "  ::  rdoOperation_CheckedChanged In ")
         frmAttachDB.Visible = False
         ' Credentials are cleared on every mode switch, so a login typed for one mode is never
         ' reused by another.
         txtPassword.Clear()
         txtUserName.Clear()
-        Butforfun.Enabled = True
+        btnAction.Enabled = True
         frmDBDetails.Show()
 
         SecureDB.Hide()
@@ -250,8 +250,8 @@ Partial Friend Class Form1
             LabelPort.Visible = False
         End If
 
-        If Not RadioButton1.Checked Then
-            GroupBox1.Visible = False
+        If Not rdoExecuteSQL.Checked Then
+            grpExecuteSQL.Visible = False
         End If
 
         If CType(sender, System.Windows.Forms.RadioButton).Text = "Change Database" And CType(sender, System.Windows.Forms.RadioButton).Checked = True Then
@@ -409,22 +409,22 @@ Partial Friend Class Form1
 
         ' The action button takes the caption of the selected mode. In Restore/Purge mode it shows
         ' the chosen sub-option instead.
-        Butforfun.Text = CType(sender, System.Windows.Forms.RadioButton).Text
+        btnAction.Text = CType(sender, System.Windows.Forms.RadioButton).Text
         If rdoRestoreDB.Checked Then
             If rdRestore.Checked Then
-                Butforfun.Text = rdRestore.Text
+                btnAction.Text = rdRestore.Text
             ElseIf rdPurge.Checked Then
-                Butforfun.Text = rdPurge.Text
+                btnAction.Text = rdPurge.Text
             End If
         End If
         ' SQL Server authentication is the default after every mode switch.
-        chkSqlAuth.Checked = True
+        rdoSqlAuth.Checked = True
         ' Reselecting the first server revalidates it for the new mode.
         If (cmbServer.Items.Count > 0) Then
             cmbServer.SelectedIndex = 0
             existservercheck()
         End If
-        My.Application.Log.WriteEntry(Now.ToString & "  ::  ChangeDB_Click OUT ")
+        My.Application.Log.WriteEntry(Now.ToString & "  ::  rdoOperation_CheckedChanged OUT ")
 
     End Sub
 

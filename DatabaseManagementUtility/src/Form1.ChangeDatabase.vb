@@ -55,8 +55,8 @@ Partial Friend Class Form1
 		
 		My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  RunPastedSQLScript Out ")
 	End Sub
-	Private Sub Butforfun_Click_1(ByVal sender As Object, ByVal e As System.EventArgs) Handles Butforfun.Click
-		My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  Butforfun_Click_1 In ")
+	Private Sub btnAction_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnAction.Click
+		My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  btnAction_Click In ")
 		
 		Dim ispreviousinstance() As Process
 		
@@ -75,9 +75,9 @@ Partial Friend Class Form1
 				MessageBox.Show("Compass 2.0 is found running on this machine.Please close Compass 2.0 and then run this utility.", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning)
 				My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  Compass 2.0 is found running on this machine.Please close Compass 2.0 and then run this utility.")
 				Exit Sub
-			ElseIf rdoChangeDB.Checked = True Or RadioButton1.Checked = True Then
+			ElseIf rdoChangeDB.Checked = True Or rdoExecuteSQL.Checked = True Then
 				cmdChangeDB_Click(sender, e)
-			ElseIf chkBackUpDB.Checked = True Then
+			ElseIf rdoBackUpDB.Checked = True Then
 				btnBackUp_Click(sender, e)
 			ElseIf rdoRestoreDB.Checked = True Then
 				If rdRestore.Checked = True Then
@@ -98,7 +98,7 @@ Partial Friend Class Form1
 			My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  " & VB.Err.Number.ToString & " " & VB.Err.Description.ToString() & " " & ex.Message.ToString(), TraceEventType.Error)
 			MessageBox.Show(objClsCommon.FormatErrorMessage(ex.Message), UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
 		End Try
-		My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  Butforfun_Click_1 OUT ")
+		My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  btnAction_Click OUT ")
 	End Sub
 	Private Sub cmdChangeDB_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  cmdChangeDB_Click In ")
@@ -112,9 +112,9 @@ Partial Friend Class Form1
 				Exit Sub
 			Else
 				Dim InstallationType As String
-				If RadioButton1.Checked Then
-					If TextBox1.Text <> "" Then
-						My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  RadioButton1.Checked")
+				If rdoExecuteSQL.Checked Then
+					If txtExecuteSQL.Text <> "" Then
+						My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  rdoExecuteSQL.Checked")
 						Dim Trust_conn As String
 						Trust_conn = DEF_NO
 						' OpenSubKey returns Nothing when the installation key is absent, so
@@ -123,17 +123,17 @@ Partial Friend Class Form1
 						' Windows authentication is used for the pasted script only on a server
 						' installation. Elsewhere the SQL login from the text boxes is used even
 						' when Windows auth is checked.
-						If (InstallationType = DEF_SERVER AndAlso chkWinAuth.Checked) Then
+						If (InstallationType = DEF_SERVER AndAlso rdoWinAuth.Checked) Then
 							Trust_conn = DEF_YES
 						End If
-						RunPastedSQLScript(cmbServer.Text, txtUserName.Text, txtPassword.Text, Trust_conn, Trim(cmbDatabase.Text), False, Trim(TextBox1.Text))
+						RunPastedSQLScript(cmbServer.Text, txtUserName.Text, txtPassword.Text, Trust_conn, Trim(cmbDatabase.Text), False, Trim(txtExecuteSQL.Text))
 					Else
 						MessageBox.Show("Please paste the SQL scripts to run on the database, in the box provided...", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
-						TextBox1.Focus()
+						txtExecuteSQL.Focus()
 					End If
 				Else
 					Dim bIsCompatibleDB As Boolean = False
-					bIsCompatibleDB = IsCompatibleDatabase(servername, Trim(cmbDatabase.Text), Trim(txtUserName.Text), Trim(txtPassword.Text), chkWinAuth.Checked)
+					bIsCompatibleDB = IsCompatibleDatabase(servername, Trim(cmbDatabase.Text), Trim(txtUserName.Text), Trim(txtPassword.Text), rdoWinAuth.Checked)
 					If bIsCompatibleDB = True Then
 						ChangeDatabase(Trim(cmbDatabase.Text), servername)
 					Else
@@ -188,7 +188,7 @@ Partial Friend Class Form1
             Dim bwinauth As Boolean
             bwinauth = False
 
-            If chkWinAuth.Checked = True Then
+            If rdoWinAuth.Checked = True Then
                 connObj.ConnectionString = strProvider & "Server=" & Trim(strServerPortNum) & ";Database=" & Databasename & ";Trusted_Connection=Yes;"
                 connstr = connObj.ConnectionString
             Else
@@ -214,7 +214,7 @@ Partial Friend Class Form1
                     Call SetDSNDetails(strDSN, "Description", strDriverType)									'Set Descriptoin
                     Call SetDSNDetails(strDSN, "Driver", strDriverPath)										'Set Driver Path
                     Call SetDSNDetails(strDSN, "LastUser", Trim(txtUserName.Text))								'Set Last user name
-                    If chkWinAuth.Checked = True Then
+                    If rdoWinAuth.Checked = True Then
                         strConnstring = strProvider & "Server=" & Trim(strServerPortNum) & ";Database=" & Databasename & ";Trusted_Connection=Yes;Connect Timeout=30;"
                         Call SetDSNDetails(strDSN, "Trusted_Connection", DEF_YES)
                     Else
@@ -243,7 +243,7 @@ Partial Friend Class Form1
                         End If
                         ret = WritePrivateProfileString("SETTINGS", "Comm Server Address", ServerPort, strFrontshellinipath)
                         ' Prepare and update Databse connection info Collectively in Frontshell.ini
-                        If chkWinAuth.Checked = True Then
+                        If rdoWinAuth.Checked = True Then
                             ' The braces quote the server value in the ODBC connection string, so
                             ' characters such as ';' or '\' in it are not taken as delimiters.
                             strDBConnection = strProvider & "server={" & strServerPortNum + "};Trusted_Connection=yes;database=" & Databasename
@@ -265,7 +265,7 @@ Partial Friend Class Form1
                     End If
                     registrytext = String.Empty
                     ' connection string to write in cmponent library
-                    If chkWinAuth.Checked Then
+                    If rdoWinAuth.Checked Then
                         ' These strings use cmbServer.Text, not strServerPortNum, so any port
                         ' added by GetServerWithPort is not part of this connection.
                         registrytext = "DSN=" + strDSN + ";DATABASE=" + Databasename.Trim + ";SERVER=" + cmbServer.Text.Trim + ";Trusted_Connection=YES;"
@@ -292,7 +292,7 @@ Partial Friend Class Form1
                     ' taken from the authentication option.
                     strComassinstpath = My.Computer.Registry.LocalMachine.OpenSubKey(REGPATH_COMPASSINSTALLATION).GetValue("InstallationType")
                     If strComassinstpath = DEF_SERVER Then
-                        If chkWinAuth.Checked Then
+                        If rdoWinAuth.Checked Then
                             UpdateDatabase(strServerPortNum, txtUserName.Text, txtPassword.Text, DEF_YES, Databasename, False)
                         Else
                             UpdateDatabase(strServerPortNum, txtUserName.Text, txtPassword.Text, DEF_NO, Databasename, False)
@@ -346,19 +346,19 @@ ErrHnd:
         End Select
         GoTo L0
     End Sub
-    Private Sub Authentication_click(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkSqlAuth.Click, chkWinAuth.Click
+    Private Sub Authentication_click(ByVal sender As Object, ByVal e As System.EventArgs) Handles rdoSqlAuth.Click, rdoWinAuth.Click
         My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  Authentication_click In ")
         ' Switching the authentication mode always discards any typed credentials. If neither
         ' option ends up checked, the fields keep their enabled state.
         txtUserName.Clear()
         txtPassword.Clear()
-        If chkWinAuth.Checked = True Then
+        If rdoWinAuth.Checked = True Then
             TrustConnect = DEF_YES
             txtUserName.Enabled = False
             txtPassword.Enabled = False
             _lblUserName_0.Enabled = False
             lblPassword.Enabled = False
-        ElseIf chkSqlAuth.Checked = True Then
+        ElseIf rdoSqlAuth.Checked = True Then
             TrustConnect = DEF_NO
             txtUserName.Enabled = True
             txtPassword.Enabled = True
@@ -395,7 +395,7 @@ ErrHnd:
     End If
     existservercheck()
     ' With Windows authentication the credential fields stay disabled after a server change.
-    If chkSqlAuth.Checked = True Then
+    If rdoSqlAuth.Checked = True Then
       txtUserName.Focus()
     Else
       txtUserName.Enabled = False

@@ -11,7 +11,7 @@ Partial Class Form1
 		Me.Label2 = New System.Windows.Forms.Label
 		Me.Label3 = New System.Windows.Forms.Label
 		Me.lbl_Existing_server = New System.Windows.Forms.Label
-		Me.Button1 = New System.Windows.Forms.Button
+		Me.btnRunOnActiveDB = New System.Windows.Forms.Button
 		Me.grpInputAccess = New System.Windows.Forms.GroupBox
 		Me.lblAccessDBPath = New System.Windows.Forms.Label
 		Me.lblAccessDBMig = New System.Windows.Forms.RichTextBox
@@ -25,12 +25,12 @@ Partial Class Form1
 		Me.lbl_Bak_File = New System.Windows.Forms.Label
 		Me.rdoRestoreDB = New System.Windows.Forms.RadioButton
 		Me.rdoChangeDB = New System.Windows.Forms.RadioButton
-		Me.chkBackUpDB = New System.Windows.Forms.RadioButton
+		Me.rdoBackUpDB = New System.Windows.Forms.RadioButton
 		Me.frmDBDetails = New System.Windows.Forms.GroupBox
 		Me.LabelPort = New System.Windows.Forms.Label
 		Me.txtPortNo = New System.Windows.Forms.TextBox
-		Me.GroupBox1 = New System.Windows.Forms.GroupBox
-		Me.TextBox1 = New System.Windows.Forms.TextBox
+		Me.grpExecuteSQL = New System.Windows.Forms.GroupBox
+		Me.txtExecuteSQL = New System.Windows.Forms.TextBox
 		Me.grpRunSQLscript = New System.Windows.Forms.GroupBox
 		Me.rdoPasteSQL = New System.Windows.Forms.RadioButton
 		Me.rdoBrowseSQL = New System.Windows.Forms.RadioButton
@@ -41,9 +41,9 @@ Partial Class Form1
 		Me.txtPastedSQL = New System.Windows.Forms.TextBox
 		Me.chkRunSQLscript = New System.Windows.Forms.CheckBox
 		Me.cmdClose = New System.Windows.Forms.Button
-		Me.Butforfun = New System.Windows.Forms.Button
-		Me.chkSqlAuth = New System.Windows.Forms.RadioButton
-		Me.chkWinAuth = New System.Windows.Forms.RadioButton
+		Me.btnAction = New System.Windows.Forms.Button
+		Me.rdoSqlAuth = New System.Windows.Forms.RadioButton
+		Me.rdoWinAuth = New System.Windows.Forms.RadioButton
 		Me.chkLocal = New System.Windows.Forms.CheckBox
 		Me.cmbServer = New System.Windows.Forms.ComboBox
 		Me.txtUserName = New System.Windows.Forms.TextBox
@@ -73,7 +73,7 @@ Partial Class Form1
 		Me.lblClientInstalln = New System.Windows.Forms.Label
 		Me.ProgressBar1 = New System.Windows.Forms.ProgressBar
 		Me.rdDeleteDB = New System.Windows.Forms.RadioButton
-		Me.RadioButton1 = New System.Windows.Forms.RadioButton
+		Me.rdoExecuteSQL = New System.Windows.Forms.RadioButton
 		Me.Label4 = New System.Windows.Forms.Label
 		Me.rdAttachDB = New System.Windows.Forms.RadioButton
 		Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog
@@ -88,7 +88,7 @@ Partial Class Form1
 		Me.grpBakFiles.SuspendLayout()
 		Me.grpRestorePurge.SuspendLayout()
 		Me.frmDBDetails.SuspendLayout()
-		Me.GroupBox1.SuspendLayout()
+		Me.grpExecuteSQL.SuspendLayout()
 		Me.grpRunSQLscript.SuspendLayout()
 		Me.grpBrowseSQL.SuspendLayout()
 		Me.frmAttachDB.SuspendLayout()
@@ -177,15 +177,15 @@ Partial Class Form1
 		Me.lbl_Existing_server.TabIndex = 22
 		Me.lbl_Existing_server.Text = "Server  Name :"
 		'
-		'Button1
+		'btnRunOnActiveDB
 		'
-		Me.Button1.Location = New System.Drawing.Point(414, 240)
-		Me.Button1.Name = "Button1"
-		Me.Button1.Size = New System.Drawing.Size(237, 35)
-		Me.Button1.TabIndex = 28
-		Me.Button1.Text = "Run Scripts on Active DB"
-		Me.Button1.UseVisualStyleBackColor = True
-		Me.Button1.Visible = False
+		Me.btnRunOnActiveDB.Location = New System.Drawing.Point(414, 240)
+		Me.btnRunOnActiveDB.Name = "btnRunOnActiveDB"
+		Me.btnRunOnActiveDB.Size = New System.Drawing.Size(237, 35)
+		Me.btnRunOnActiveDB.TabIndex = 28
+		Me.btnRunOnActiveDB.Text = "Run Scripts on Active DB"
+		Me.btnRunOnActiveDB.UseVisualStyleBackColor = True
+		Me.btnRunOnActiveDB.Visible = False
 		'
 		'grpInputAccess
 		'
@@ -341,33 +341,33 @@ Partial Class Form1
 		Me.rdoChangeDB.Text = "Change Database"
 		Me.rdoChangeDB.UseVisualStyleBackColor = False
 		'
-		'chkBackUpDB
+		'rdoBackUpDB
 		'
-		Me.chkBackUpDB.BackColor = System.Drawing.Color.Transparent
-		Me.chkBackUpDB.Cursor = System.Windows.Forms.Cursors.Default
-		Me.chkBackUpDB.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-		Me.chkBackUpDB.ForeColor = System.Drawing.SystemColors.ControlText
-		Me.chkBackUpDB.Location = New System.Drawing.Point(127, 9)
-		Me.chkBackUpDB.Name = "chkBackUpDB"
-		Me.chkBackUpDB.RightToLeft = System.Windows.Forms.RightToLeft.No
-		Me.chkBackUpDB.Size = New System.Drawing.Size(118, 21)
-		Me.chkBackUpDB.TabIndex = 11
-		Me.chkBackUpDB.Text = "Backup Database"
-		Me.chkBackUpDB.UseVisualStyleBackColor = False
+		Me.rdoBackUpDB.BackColor = System.Drawing.Color.Transparent
+		Me.rdoBackUpDB.Cursor = System.Windows.Forms.Cursors.Default
+		Me.rdoBackUpDB.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.rdoBackUpDB.ForeColor = System.Drawing.SystemColors.ControlText
+		Me.rdoBackUpDB.Location = New System.Drawing.Point(127, 9)
+		Me.rdoBackUpDB.Name = "rdoBackUpDB"
+		Me.rdoBackUpDB.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.rdoBackUpDB.Size = New System.Drawing.Size(118, 21)
+		Me.rdoBackUpDB.TabIndex = 11
+		Me.rdoBackUpDB.Text = "Backup Database"
+		Me.rdoBackUpDB.UseVisualStyleBackColor = False
 		'
 		'frmDBDetails
 		'
 		Me.frmDBDetails.BackColor = System.Drawing.Color.Transparent
-		Me.frmDBDetails.Controls.Add(Me.Button1)
+		Me.frmDBDetails.Controls.Add(Me.btnRunOnActiveDB)
 		Me.frmDBDetails.Controls.Add(Me.LabelPort)
 		Me.frmDBDetails.Controls.Add(Me.txtPortNo)
-		Me.frmDBDetails.Controls.Add(Me.GroupBox1)
+		Me.frmDBDetails.Controls.Add(Me.grpExecuteSQL)
 		Me.frmDBDetails.Controls.Add(Me.grpRunSQLscript)
 		Me.frmDBDetails.Controls.Add(Me.chkRunSQLscript)
 		Me.frmDBDetails.Controls.Add(Me.cmdClose)
-		Me.frmDBDetails.Controls.Add(Me.Butforfun)
-		Me.frmDBDetails.Controls.Add(Me.chkSqlAuth)
-		Me.frmDBDetails.Controls.Add(Me.chkWinAuth)
+		Me.frmDBDetails.Controls.Add(Me.btnAction)
+		Me.frmDBDetails.Controls.Add(Me.rdoSqlAuth)
+		Me.frmDBDetails.Controls.Add(Me.rdoWinAuth)
 		Me.frmDBDetails.Controls.Add(Me.chkLocal)
 		Me.frmDBDetails.Controls.Add(Me.cmbServer)
 		Me.frmDBDetails.Controls.Add(Me.txtUserName)
@@ -405,24 +405,24 @@ Partial Class Form1
 		Me.txtPortNo.Size = New System.Drawing.Size(65, 20)
 		Me.txtPortNo.TabIndex = 37
 		'
-		'GroupBox1
+		'grpExecuteSQL
 		'
-		Me.GroupBox1.Controls.Add(Me.TextBox1)
-		Me.GroupBox1.Location = New System.Drawing.Point(385, 96)
-		Me.GroupBox1.Name = "GroupBox1"
-		Me.GroupBox1.Size = New System.Drawing.Size(290, 139)
-		Me.GroupBox1.TabIndex = 34
-		Me.GroupBox1.TabStop = False
-		Me.GroupBox1.Text = "Paste the SQL scripts in the box below"
-		Me.GroupBox1.Visible = False
+		Me.grpExecuteSQL.Controls.Add(Me.txtExecuteSQL)
+		Me.grpExecuteSQL.Location = New System.Drawing.Point(385, 96)
+		Me.grpExecuteSQL.Name = "grpExecuteSQL"
+		Me.grpExecuteSQL.Size = New System.Drawing.Size(290, 139)
+		Me.grpExecuteSQL.TabIndex = 34
+		Me.grpExecuteSQL.TabStop = False
+		Me.grpExecuteSQL.Text = "Paste the SQL scripts in the box below"
+		Me.grpExecuteSQL.Visible = False
 		'
-		'TextBox1
+		'txtExecuteSQL
 		'
-		Me.TextBox1.Location = New System.Drawing.Point(6, 19)
-		Me.TextBox1.Multiline = True
-		Me.TextBox1.Name = "TextBox1"
-		Me.TextBox1.Size = New System.Drawing.Size(280, 114)
-		Me.TextBox1.TabIndex = 3
+		Me.txtExecuteSQL.Location = New System.Drawing.Point(6, 19)
+		Me.txtExecuteSQL.Multiline = True
+		Me.txtExecuteSQL.Name = "txtExecuteSQL"
+		Me.txtExecuteSQL.Size = New System.Drawing.Size(280, 114)
+		Me.txtExecuteSQL.TabIndex = 3
 		'
 		'grpRunSQLscript
 		'
@@ -531,44 +531,44 @@ Partial Class Form1
 		Me.cmdClose.Text = "&Close"
 		Me.cmdClose.UseVisualStyleBackColor = True
 		'
-		'Butforfun
+		'btnAction
 		'
-		Me.Butforfun.Location = New System.Drawing.Point(101, 238)
-		Me.Butforfun.Name = "Butforfun"
-		Me.Butforfun.Size = New System.Drawing.Size(145, 25)
-		Me.Butforfun.TabIndex = 21
-		Me.Butforfun.Text = "Change Database"
-		Me.Butforfun.UseVisualStyleBackColor = True
+		Me.btnAction.Location = New System.Drawing.Point(101, 238)
+		Me.btnAction.Name = "btnAction"
+		Me.btnAction.Size = New System.Drawing.Size(145, 25)
+		Me.btnAction.TabIndex = 21
+		Me.btnAction.Text = "Change Database"
+		Me.btnAction.UseVisualStyleBackColor = True
 		'
-		'chkSqlAuth
+		'rdoSqlAuth
 		'
-		Me.chkSqlAuth.BackColor = System.Drawing.Color.Transparent
-		Me.chkSqlAuth.Checked = True
-		Me.chkSqlAuth.Cursor = System.Windows.Forms.Cursors.Default
-		Me.chkSqlAuth.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-		Me.chkSqlAuth.ForeColor = System.Drawing.SystemColors.ControlText
-		Me.chkSqlAuth.Location = New System.Drawing.Point(67, 70)
-		Me.chkSqlAuth.Name = "chkSqlAuth"
-		Me.chkSqlAuth.RightToLeft = System.Windows.Forms.RightToLeft.No
-		Me.chkSqlAuth.Size = New System.Drawing.Size(400, 17)
-		Me.chkSqlAuth.TabIndex = 4
-		Me.chkSqlAuth.TabStop = True
-		Me.chkSqlAuth.Text = "SQL Server authentication using a login ID and password entered by the user"
-		Me.chkSqlAuth.UseVisualStyleBackColor = False
+		Me.rdoSqlAuth.BackColor = System.Drawing.Color.Transparent
+		Me.rdoSqlAuth.Checked = True
+		Me.rdoSqlAuth.Cursor = System.Windows.Forms.Cursors.Default
+		Me.rdoSqlAuth.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.rdoSqlAuth.ForeColor = System.Drawing.SystemColors.ControlText
+		Me.rdoSqlAuth.Location = New System.Drawing.Point(67, 70)
+		Me.rdoSqlAuth.Name = "rdoSqlAuth"
+		Me.rdoSqlAuth.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.rdoSqlAuth.Size = New System.Drawing.Size(400, 17)
+		Me.rdoSqlAuth.TabIndex = 4
+		Me.rdoSqlAuth.TabStop = True
+		Me.rdoSqlAuth.Text = "SQL Server authentication using a login ID and password entered by the user"
+		Me.rdoSqlAuth.UseVisualStyleBackColor = False
 		'
-		'chkWinAuth
+		'rdoWinAuth
 		'
-		Me.chkWinAuth.BackColor = System.Drawing.Color.Transparent
-		Me.chkWinAuth.Cursor = System.Windows.Forms.Cursors.Default
-		Me.chkWinAuth.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-		Me.chkWinAuth.ForeColor = System.Drawing.SystemColors.ControlText
-		Me.chkWinAuth.Location = New System.Drawing.Point(66, 47)
-		Me.chkWinAuth.Name = "chkWinAuth"
-		Me.chkWinAuth.RightToLeft = System.Windows.Forms.RightToLeft.No
-		Me.chkWinAuth.Size = New System.Drawing.Size(338, 17)
-		Me.chkWinAuth.TabIndex = 3
-		Me.chkWinAuth.Text = "Windows NT authentication using the network login ID"
-		Me.chkWinAuth.UseVisualStyleBackColor = False
+		Me.rdoWinAuth.BackColor = System.Drawing.Color.Transparent
+		Me.rdoWinAuth.Cursor = System.Windows.Forms.Cursors.Default
+		Me.rdoWinAuth.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+		Me.rdoWinAuth.ForeColor = System.Drawing.SystemColors.ControlText
+		Me.rdoWinAuth.Location = New System.Drawing.Point(66, 47)
+		Me.rdoWinAuth.Name = "rdoWinAuth"
+		Me.rdoWinAuth.RightToLeft = System.Windows.Forms.RightToLeft.No
+		Me.rdoWinAuth.Size = New System.Drawing.Size(338, 17)
+		Me.rdoWinAuth.TabIndex = 3
+		Me.rdoWinAuth.Text = "Windows NT authentication using the network login ID"
+		Me.rdoWinAuth.UseVisualStyleBackColor = False
 		'
 		'chkLocal
 		'
@@ -899,16 +899,16 @@ Partial Class Form1
 		Me.rdDeleteDB.Text = "Delete Database"
 		Me.rdDeleteDB.UseVisualStyleBackColor = False
 		'
-		'RadioButton1
+		'rdoExecuteSQL
 		'
-		Me.RadioButton1.AutoSize = True
-		Me.RadioButton1.BackColor = System.Drawing.Color.Transparent
-		Me.RadioButton1.Location = New System.Drawing.Point(596, 10)
-		Me.RadioButton1.Name = "RadioButton1"
-		Me.RadioButton1.Size = New System.Drawing.Size(125, 18)
-		Me.RadioButton1.TabIndex = 29
-		Me.RadioButton1.Text = "Execute SQL Scripts"
-		Me.RadioButton1.UseVisualStyleBackColor = False
+		Me.rdoExecuteSQL.AutoSize = True
+		Me.rdoExecuteSQL.BackColor = System.Drawing.Color.Transparent
+		Me.rdoExecuteSQL.Location = New System.Drawing.Point(596, 10)
+		Me.rdoExecuteSQL.Name = "rdoExecuteSQL"
+		Me.rdoExecuteSQL.Size = New System.Drawing.Size(125, 18)
+		Me.rdoExecuteSQL.TabIndex = 29
+		Me.rdoExecuteSQL.Text = "Execute SQL Scripts"
+		Me.rdoExecuteSQL.UseVisualStyleBackColor = False
 		'
 		'Label4
 		'
@@ -1020,7 +1020,7 @@ Partial Class Form1
 		Me.Controls.Add(Me.lblPleaseWait)
 		Me.Controls.Add(Me.rdAttachDB)
 		Me.Controls.Add(Me.Label4)
-		Me.Controls.Add(Me.RadioButton1)
+		Me.Controls.Add(Me.rdoExecuteSQL)
 		Me.Controls.Add(Me.ProgressBar1)
 		Me.Controls.Add(Me.rdDeleteDB)
 		Me.Controls.Add(Me.lblClientInstalln)
@@ -1029,7 +1029,7 @@ Partial Class Form1
 		Me.Controls.Add(Me.frmDBDetails)
 		Me.Controls.Add(Me.rdoRestoreDB)
 		Me.Controls.Add(Me.rdoChangeDB)
-		Me.Controls.Add(Me.chkBackUpDB)
+		Me.Controls.Add(Me.rdoBackUpDB)
 		Me.Controls.Add(Me.frmDBSelection)
 		Me.Controls.Add(Me.grpInputAccess)
 		Me.Controls.Add(Me.grpBakFiles)
@@ -1053,8 +1053,8 @@ Partial Class Form1
 		Me.grpRestorePurge.PerformLayout()
 		Me.frmDBDetails.ResumeLayout(False)
 		Me.frmDBDetails.PerformLayout()
-		Me.GroupBox1.ResumeLayout(False)
-		Me.GroupBox1.PerformLayout()
+		Me.grpExecuteSQL.ResumeLayout(False)
+		Me.grpExecuteSQL.PerformLayout()
 		Me.grpRunSQLscript.ResumeLayout(False)
 		Me.grpRunSQLscript.PerformLayout()
 		Me.grpBrowseSQL.ResumeLayout(False)

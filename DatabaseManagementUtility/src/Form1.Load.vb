@@ -69,10 +69,10 @@ Partial Friend Class Form1
             End If
 
             ' The edition check is skipped when the backup option is ticked.
-            If Not chkBackUpDB.Checked And objClsCommon.IsMSDE(strServName, txtUserName.Text, txtPassword.Text, TrustConnect) Then
+            If Not rdoBackUpDB.Checked And objClsCommon.IsMSDE(strServName, txtUserName.Text, txtPassword.Text, TrustConnect) Then
                 ' If MSDE
                 MessageBox.Show("You are trying to Connect to MSDE for which Compass is not supported." & vbCrLf & "Please provide different SQL Server to proceed.", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            ElseIf Not chkWinAuth.Checked And Trim(txtUserName.Text) = Nothing Then
+            ElseIf Not rdoWinAuth.Checked And Trim(txtUserName.Text) = Nothing Then
                 'If not windows then check for loginid
                 MessageBox.Show("Please enter Login ID", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 txtUserName.Focus()
@@ -90,11 +90,11 @@ Partial Friend Class Form1
                     Else
                         'Fetch the database list
                         If LoadDataBaseList() Then
-                            Butforfun.Enabled = True
+                            btnAction.Enabled = True
                             cmbDatabase.Enabled = True
 
                         Else
-                            Butforfun.Enabled = False
+                            btnAction.Enabled = False
                         End If
                     End If
                 End If
@@ -276,11 +276,11 @@ Partial Friend Class Form1
                 txtPassword.Text = strPass
 
                 If TrustConnect = DEF_YES Then
-                    chkSqlAuth.Checked = False
-                    chkWinAuth.Checked = True
+                    rdoSqlAuth.Checked = False
+                    rdoWinAuth.Checked = True
                 Else
-                    chkSqlAuth.Checked = True
-                    chkWinAuth.Checked = False
+                    rdoSqlAuth.Checked = True
+                    rdoWinAuth.Checked = False
                 End If
 
                 ' Change the current selected database to the one user has selected
@@ -364,10 +364,10 @@ Partial Friend Class Form1
         If strInstallationType = DEF_CLIENT Then
 
             rdoRestoreDB.Enabled = False
-            chkBackUpDB.Enabled = False
+            rdoBackUpDB.Enabled = False
             rdMigrateAccess.Enabled = False
             rdDeleteDB.Enabled = False
-            RadioButton1.Enabled = False
+            rdoExecuteSQL.Enabled = False
             rdAttachDB.Enabled = False
             lblClientInstalln.Visible = True
             rdoSecure.Enabled = False
@@ -518,9 +518,9 @@ LError:
         LabelDB.Text = Trim(strDatabase)
 
         If TrustConnect = DEF_YES Then
-            chkWinAuth.Checked = True
+            rdoWinAuth.Checked = True
         Else
-            chkSqlAuth.Checked = True
+            rdoSqlAuth.Checked = True
         End If
 
 LExit:
@@ -555,7 +555,7 @@ LError:
             Exit Function
         End If
 
-        If Not chkWinAuth.Checked Then
+        If Not rdoWinAuth.Checked Then
             ' If not windows authentication
             If Trim(txtUserName.Text) = vbNullString Then
                 ' User name should not be empty

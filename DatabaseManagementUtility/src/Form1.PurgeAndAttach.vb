@@ -89,11 +89,11 @@ Line1:
         rdoChangeDB.Enabled = False
         rdoRestoreDB.Enabled = False
         rdAttachDB.Enabled = False
-        chkBackUpDB.Enabled = False
+        rdoBackUpDB.Enabled = False
         frmDBDetails.Enabled = False
         grpInputAccess.Enabled = False
         rdDeleteDB.Enabled = False
-        RadioButton1.Enabled = False
+        rdoExecuteSQL.Enabled = False
         lblmigrationProgress.Show()
         ProgressBar1.Show()
         Me.ControlBox = False
@@ -106,11 +106,11 @@ Line1:
         rdoChangeDB.Enabled = True
         rdoRestoreDB.Enabled = True
         rdAttachDB.Enabled = True
-        chkBackUpDB.Enabled = True
+        rdoBackUpDB.Enabled = True
         frmDBDetails.Enabled = True
         grpInputAccess.Enabled = True
         rdDeleteDB.Enabled = True
-        RadioButton1.Enabled = True
+        rdoExecuteSQL.Enabled = True
         Me.ControlBox = True
         lblmigrationProgress.Hide()
         ProgressBar1.Hide()
@@ -136,17 +136,17 @@ Line1:
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "rdRestore_CheckedChanged In ")
         If rdoRestoreDB.Checked = True Then
             If rdRestore.Checked = True Then
-                Butforfun.Text = rdRestore.Text
+                btnAction.Text = rdRestore.Text
                 EnableSQLServerControls(True)
                 chkLocal.Enabled = False
-                GroupBox1.Visible = False
+                grpExecuteSQL.Visible = False
                 ' The first server is selected and checked only when the list has entries.
                 If cmbServer.Items.Count > 0 Then
                     cmbServer.SelectedIndex = 0
                     existservercheck()
                 End If
             ElseIf rdPurge.Checked = True Then
-                Butforfun.Text = rdPurge.Text
+                btnAction.Text = rdPurge.Text
             End If
         End If
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "rdRestore_CheckedChanged Out ")
@@ -155,9 +155,9 @@ Line1:
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "rdPurge_CheckedChanged In ")
         If rdoRestoreDB.Checked = True Then
             If rdRestore.Checked = True Then
-                Butforfun.Text = rdRestore.Text
+                btnAction.Text = rdRestore.Text
             ElseIf rdPurge.Checked = True Then
-                Butforfun.Text = rdPurge.Text
+                btnAction.Text = rdPurge.Text
                 ' The connection fields stay disabled while Purge is chosen and are re-enabled by
                 ' the Restore branch in rdRestore_CheckedChanged.
                 EnableSQLServerControls(False)
@@ -174,8 +174,8 @@ Line1:
         txtPassword.Enabled = blnEnable
         lblPassword.Enabled = blnEnable
         _lblUserName_0.Enabled = blnEnable
-        chkWinAuth.Enabled = blnEnable
-        chkSqlAuth.Enabled = blnEnable
+        rdoWinAuth.Enabled = blnEnable
+        rdoSqlAuth.Enabled = blnEnable
         RestoreDBname.Enabled = blnEnable
         _lblDatabase_0.Enabled = blnEnable
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "EnableSQLServerControls Out ")
@@ -257,16 +257,16 @@ Line1:
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "rdoPasteSQL_CheckedChanged Out ")
     End Sub
 
-    Private Sub RadioButton1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButton1.CheckedChanged
-        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "RadioButton1_CheckedChanged In ")
+    Private Sub rdoExecuteSQL_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rdoExecuteSQL.CheckedChanged
+        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "rdoExecuteSQL_CheckedChanged In ")
         ' Selects the run-scripts mode: the attach panel is hidden, and an existing database is
         ' chosen through cmbDatabase and cmdConnect.
-        If RadioButton1.Checked = True Then
+        If rdoExecuteSQL.Checked = True Then
             frmAttachDB.Visible = False
             frmDBDetails.Enabled = True
-            GroupBox1.Visible = True
+            grpExecuteSQL.Visible = True
             frmDBSelection.Visible = True
-            Butforfun.Text = "Run Scripts on DB"
+            btnAction.Text = "Run Scripts on DB"
             RestoreDBname.Visible = False
             cmdConnect.Visible = True
             cmbDatabase.Visible = True
@@ -274,17 +274,17 @@ Line1:
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "rdoPasteSQL_CheckedChanged Out ")
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "Button1_Click In ")
-        If TextBox1.Text <> "" Then
+    Private Sub btnRunOnActiveDB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRunOnActiveDB.Click
+        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "btnRunOnActiveDB_Click In ")
+        If txtExecuteSQL.Text <> "" Then
             ' Server, user and database come from the labels filled when connecting, not from the
             ' editable fields. Leading and trailing spaces are removed from each.
-            RunPastedSQLScript(Trim(LabelServerName.Text), Trim(LabelUserName.Text), Trim(strPass), TrustConnect, Trim(LabelDB.Text), False, Trim(TextBox1.Text))
+            RunPastedSQLScript(Trim(LabelServerName.Text), Trim(LabelUserName.Text), Trim(strPass), TrustConnect, Trim(LabelDB.Text), False, Trim(txtExecuteSQL.Text))
         Else
             MessageBox.Show("Please paste the SQL scripts to run on the database, in the box provided...", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
-            TextBox1.Focus()
+            txtExecuteSQL.Focus()
         End If
-        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "Button1_Click Out ")
+        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "btnRunOnActiveDB_Click Out ")
     End Sub
 
     Private Sub BtBrowseMDFfile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtBrowseMDFfile.Click
@@ -341,7 +341,7 @@ Line1:
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "getSQLSerInstancePath Out ")
     End Sub
     ''' <summary>
-    ''' Reverses EnableControlsForAttachDB, except that GroupBox1 stays hidden and chkLocal stays
+    ''' Reverses EnableControlsForAttachDB, except that grpExecuteSQL stays hidden and chkLocal stays
     ''' disabled.
     ''' </summary>
     Public Sub DisableControlsForAttachDB()
@@ -349,7 +349,7 @@ Line1:
         cmbDatabase.Show()
         RestoreDBname.Show()
         cmdConnect.Show()
-        Butforfun.Visible = True
+        btnAction.Visible = True
         cmdClose.Visible = True
         _lblDatabase_0.Visible = True
         frmAttachDB.Visible = False
@@ -364,10 +364,10 @@ Line1:
         cmbDatabase.Hide()
         cmdConnect.Hide()
         RestoreDBname.Hide()
-        Butforfun.Visible = False
+        btnAction.Visible = False
         cmdClose.Visible = False
         _lblDatabase_0.Visible = False
-        GroupBox1.Visible = False
+        grpExecuteSQL.Visible = False
         chkLocal.Enabled = False
         frmDBSelection.Show()
         frmAttachDB.Visible = True
@@ -389,12 +389,12 @@ Line1:
                 Exit Sub
             End If
             ''MSDE check
-            If Not chkBackUpDB.Checked And objClsCommon.IsMSDE(cmbServer.Text, txtUserName.Text, txtPassword.Text, TrustConnect) Then
+            If Not rdoBackUpDB.Checked And objClsCommon.IsMSDE(cmbServer.Text, txtUserName.Text, txtPassword.Text, TrustConnect) Then
                 MessageBox.Show("You are trying to Connect to MSDE for which Compass is not supported." & vbCrLf & "Please provide different SQL Server to proceed.", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 GoTo Line1
             End If
 
-            If chkWinAuth.Checked = False And Trim(txtUserName.Text) = vbNullString Then
+            If rdoWinAuth.Checked = False And Trim(txtUserName.Text) = vbNullString Then
                 MessageBox.Show("Please enter Login ID", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 txtUserName.Focus()
                 GoTo Line1

@@ -33,11 +33,11 @@ Partial Friend Class Form1
             If strBreak.Length > 1 Then 'count > 1 implies that instantname is specified in the server
                 For i = 0 To strBreak.Length - 1
                     If LCase(strBreak(i)) = DEF_INSTANCE Then
-                        chkSqlAuth.Checked = True
+                        rdoSqlAuth.Checked = True
                         txtUserName.Text = DEF_USER_NAME
                         txtPassword.Text = DEF_PASSWORD
-                        chkSqlAuth.Enabled = False
-                        chkWinAuth.Enabled = False
+                        rdoSqlAuth.Enabled = False
+                        rdoWinAuth.Enabled = False
                         txtUserName.Enabled = False
                         txtPassword.Enabled = False
                         _lblUserName_0.Enabled = False
@@ -51,17 +51,17 @@ Partial Friend Class Form1
             If Not blnExistServer Then
                 txtUserName.Clear()
                 txtPassword.Clear()
-                chkSqlAuth.Enabled = True
-                chkWinAuth.Enabled = True
+                rdoSqlAuth.Enabled = True
+                rdoWinAuth.Enabled = True
                 txtUserName.Enabled = True
                 txtPassword.Enabled = True
                 _lblUserName_0.Enabled = True
                 lblPassword.Enabled = True
             End If
             ' If neither box is checked, TrustConnect keeps its previous value.
-            If chkWinAuth.Checked Then
+            If rdoWinAuth.Checked Then
                 TrustConnect = DEF_YES
-            ElseIf chkSqlAuth.Checked Then
+            ElseIf rdoSqlAuth.Checked Then
                 TrustConnect = DEF_NO
             End If
             ' The database list belonged to the previous server, so it is emptied and disabled
@@ -202,12 +202,12 @@ Partial Friend Class Form1
 
         My.Application.Log.WriteEntry(Now.ToString & "  ::  rdMigrateAccess_CheckedChanged In ")
         frmAttachDB.Visible = False
-        Butforfun.Enabled = True
+        btnAction.Enabled = True
         blnCalledFromMigration = False
         ' CheckedChanged also fires when the button is unchecked. The migration layout is applied
         ' only when this exact caption is the one being checked.
         If (CType(sender, RadioButton).Text = "Migrate Access DB") And (CType(sender, RadioButton).Checked = True) Then
-            GroupBox1.Visible = False
+            grpExecuteSQL.Visible = False
             frmAttachDB.Visible = False
             Dim strLocalServer As String
             strLocalServer = GetLocalServer()
@@ -242,11 +242,11 @@ Partial Friend Class Form1
         Else
             lblAccessDBMig.Text = ""
         End If
-        Butforfun.Text = CType(sender, RadioButton).Text
+        btnAction.Text = CType(sender, RadioButton).Text
         EnableSQLServerControls(True)
         ' This runs on every change, whichever button raised it. Selecting the first server and
         ' calling existservercheck can then overwrite the credentials with the default ones.
-        chkSqlAuth.Checked = True
+        rdoSqlAuth.Checked = True
         If cmbServer.Items.Count > 0 Then
             cmbServer.SelectedIndex = 0 'Set the 1st item as selected
             existservercheck()
@@ -274,7 +274,7 @@ Partial Friend Class Form1
             ' fails here.
             If (cmbServer.Text = Nothing) Then
                 MessageBox.Show("Please select the Server Name", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-            ElseIf ((txtUserName.Text = Nothing) And chkSqlAuth.Checked = True) Then    'if UserName is null
+            ElseIf ((txtUserName.Text = Nothing) And rdoSqlAuth.Checked = True) Then    'if UserName is null
                 MessageBox.Show("Please enter the Login ID", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             ElseIf (RestoreDBname.Text = Nothing) Then
                 MessageBox.Show("Please enter the DataBase name", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -325,9 +325,9 @@ Partial Friend Class Form1
                         Dim exepath_migration As String
                         exepath_migration = GetCompass20InstallPath() & "\EXE\AccessToSQLMigration.exe"
                         If File.Exists(exepath_migration) = True Then
-                            If chkWinAuth.Checked = True Then
+                            If rdoWinAuth.Checked = True Then
                                 args = "/server=" & cmbServer.Text & " /user=" & txtUserName.Text & " /password=" & txtPassword.Text & " /database=" & strDatabaseName & " /source=""" & strAccessDBPath & """ /AuthenticationType=WINDOWS"
-                            ElseIf chkSqlAuth.Checked = True Then
+                            ElseIf rdoSqlAuth.Checked = True Then
                                 args = "/server=" & cmbServer.Text & " /user=" & txtUserName.Text & " /password=" & txtPassword.Text & " /database=" & strDatabaseName & " /source=""" & strAccessDBPath & """ /AuthenticationType=SQL"
                             End If
                             objClsCommon.LaunchAppAndWait(exepath_migration, args)
@@ -348,7 +348,7 @@ Partial Friend Class Form1
                                 ' Database Failed".
                                 Dim strInstallationType As String = My.Computer.Registry.LocalMachine.OpenSubKey(REGPATH_COMPASSINSTALLATION).GetValue("InstallationType")
                                 If strInstallationType = DEF_SERVER Then
-                                    If chkWinAuth.Checked = True Then
+                                    If rdoWinAuth.Checked = True Then
                                         UpdateDatabase(cmbServer.Text, txtUserName.Text, txtPassword.Text, DEF_YES, strDatabaseName, False)
                                     Else
                                         UpdateDatabase(cmbServer.Text, txtUserName.Text, txtPassword.Text, DEF_NO, strDatabaseName, False)
@@ -400,7 +400,7 @@ Partial Friend Class Form1
             Dim DeletedDatabasename As String
             If cmbServer.Text = Nothing Then
                 MessageBox.Show("Please select the Server Name", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-            ElseIf (txtUserName.Text = Nothing And chkSqlAuth.Checked = True) Then    'if UserName is null
+            ElseIf (txtUserName.Text = Nothing And rdoSqlAuth.Checked = True) Then    'if UserName is null
                 MessageBox.Show("Please enter the Login ID", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             ElseIf cmbDatabase.Text = Nothing Then
                 MessageBox.Show("Please enter the DataBase name", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -444,7 +444,7 @@ Partial Friend Class Form1
                     Else
                         ' When no database is left, the action button is disabled because there is
                         ' nothing left to act on.
-                        Butforfun.Enabled = False
+                        btnAction.Enabled = False
                     End If
                 End If
             End If

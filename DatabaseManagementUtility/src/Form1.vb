@@ -133,16 +133,13 @@ Partial Friend Class Form1
 
     Public WithEvents rdoRestoreDB As System.Windows.Forms.RadioButton
     Public WithEvents rdoChangeDB As System.Windows.Forms.RadioButton
-    Public WithEvents chkBackUpDB As System.Windows.Forms.RadioButton
+    Public WithEvents rdoBackUpDB As System.Windows.Forms.RadioButton
     Public WithEvents Label2 As System.Windows.Forms.Label
     Public WithEvents Label3 As System.Windows.Forms.Label
     Public WithEvents lbl_Existing_server As System.Windows.Forms.Label
     Public WithEvents frmDBSelection As System.Windows.Forms.GroupBox
-    ''' <summary>
-    ''' RadioButtons, not CheckBoxes: checking one unchecks the others sharing its container.
-    ''' </summary>
-    Public WithEvents chkSqlAuth As System.Windows.Forms.RadioButton
-    Public WithEvents chkWinAuth As System.Windows.Forms.RadioButton
+    Public WithEvents rdoSqlAuth As System.Windows.Forms.RadioButton
+    Public WithEvents rdoWinAuth As System.Windows.Forms.RadioButton
     Public WithEvents chkLocal As System.Windows.Forms.CheckBox
     Public WithEvents cmbServer As System.Windows.Forms.ComboBox
     Public WithEvents txtUserName As System.Windows.Forms.TextBox
@@ -179,16 +176,16 @@ Partial Friend Class Form1
     Friend WithEvents grpRunSQLscript As System.Windows.Forms.GroupBox
     Friend WithEvents txtPastedSQL As System.Windows.Forms.TextBox
     Friend WithEvents lblAccessDBMig As System.Windows.Forms.RichTextBox
-    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
-    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents grpExecuteSQL As System.Windows.Forms.GroupBox
+    Friend WithEvents txtExecuteSQL As System.Windows.Forms.TextBox
     Friend WithEvents rdDeleteDB As System.Windows.Forms.RadioButton
-    Friend WithEvents RadioButton1 As System.Windows.Forms.RadioButton
-    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents rdoExecuteSQL As System.Windows.Forms.RadioButton
+    Friend WithEvents btnRunOnActiveDB As System.Windows.Forms.Button
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents LabelPort As System.Windows.Forms.Label
     Friend WithEvents txtPortNo As System.Windows.Forms.TextBox
     Friend WithEvents rdAttachDB As System.Windows.Forms.RadioButton
-    Friend WithEvents Butforfun As System.Windows.Forms.Button
+    Friend WithEvents btnAction As System.Windows.Forms.Button
     Friend WithEvents RestoreDBname As System.Windows.Forms.TextBox
     Friend WithEvents frmAttachDB As System.Windows.Forms.GroupBox
     Friend WithEvents txtDbName As System.Windows.Forms.TextBox

@@ -31,23 +31,23 @@ Public Class JobTests
             Dim form = program.Form
             Assert.Contains("OtherDB", program.FetchDatabases("sa", RunningForm.SA_PASSWORD))
             form.cmbDatabase.Text = "OtherDB"
-            program.Click(form.Butforfun)
+            program.Click(form.btnAction)
             Assert.EndsWith("Missing tables: user_security_options, Companies, DealerFeatures", program.Last)
 
             program.FetchDatabases("reportuser", "report123")
             form.cmbDatabase.Text = "CompassDB"
-            program.Click(form.Butforfun)
+            program.Click(form.btnAction)
             Assert.StartsWith("Current SQL user does not have sufficient privilege", program.Last)
 
             program.FetchDatabases("compassuser", "compass123")
             form.cmbDatabase.Text = "CompassDB"
-            program.Click(form.Butforfun)
+            program.Click(form.btnAction)
             Assert.Equal("Database changed successfully", program.Last)
             Assert.Contains("Trusted_Connection=no;uid=compassuser;database=CompassDB", File.ReadAllText(IO.Path.Combine(EnvironmentFolder, "Windows", "Frontshell.ini")))
 
             program.FetchDatabases("sa", RunningForm.SA_PASSWORD)
             form.cmbDatabase.Text = "CompassDB"
-            program.Click(form.Butforfun)
+            program.Click(form.btnAction)
             Assert.Equal("Database changed successfully", program.Last)
             Assert.Equal("CompassDB", form.LabelDB.Text)
         End Using
@@ -62,10 +62,10 @@ Public Class JobTests
     <Fact>
     Public Sub BackupWritesTheDatabaseToTheBackupFolder()
         Using program As New RunningForm
-            program.Form.chkBackUpDB.Checked = True
+            program.Form.rdoBackUpDB.Checked = True
             program.FetchDatabases("sa", RunningForm.SA_PASSWORD)
             program.Form.cmbDatabase.Text = "OtherDB"
-            program.Click(program.Form.Butforfun)
+            program.Click(program.Form.btnAction)
             Assert.StartsWith("Database Backup created Successfully", program.Last)
         End Using
         Dim backup = Directory.GetFiles(BackupFolder(), "OtherDB_*.bak").Single()
@@ -86,7 +86,7 @@ Public Class JobTests
             form.RestoreDBname.Text = name
             form.txtUserName.Text = "sa"
             form.txtPassword.Text = RunningForm.SA_PASSWORD
-            program.Click(form.Butforfun)
+            program.Click(form.btnAction)
             Assert.StartsWith("Restored database successfully.Press Yes", program.Last)
             form.rdoChangeDB.Checked = True
             Assert.Contains(name, program.FetchDatabases("sa", RunningForm.SA_PASSWORD))
@@ -102,7 +102,7 @@ Public Class JobTests
             form.rdoRestoreDB.Checked = True
             form.rdPurge.Checked = True
             form.Backup_fileList.SelectedItem = IO.Path.GetFileName(backup)
-            program.Click(form.Butforfun)
+            program.Click(form.btnAction)
             Assert.StartsWith("Deleted the back up file " & IO.Path.GetFileName(backup), program.Last)
             Assert.DoesNotContain(IO.Path.GetFileName(backup), form.Backup_fileList.Items.Cast(Of Object)().Select(Function(o) CStr(o)))
         End Using
@@ -118,11 +118,11 @@ Public Class JobTests
             form.rdDeleteDB.Checked = True
             program.FetchDatabases("sa", RunningForm.SA_PASSWORD)
             form.cmbDatabase.Text = form.LabelDB.Text
-            program.Click(form.Butforfun)
+            program.Click(form.btnAction)
             Assert.StartsWith("The selected database '" & form.LabelDB.Text & "'  is active Compass Database", program.Last)
 
             form.cmbDatabase.Text = name
-            program.Click(form.Butforfun)
+            program.Click(form.btnAction)
             Assert.StartsWith("Deleted database " & name & " successfully.", program.Last)
         End Using
         Assert.Empty(Query("master", "SELECT name FROM sysdatabases WHERE name = '" & name & "'"))
@@ -134,11 +134,11 @@ Public Class JobTests
         Dim table = "Pasted" & Now.ToString("HHmmssfff")
         Using program As New RunningForm
             Dim form = program.Form
-            form.RadioButton1.Checked = True
+            form.rdoExecuteSQL.Checked = True
             program.FetchDatabases("sa", RunningForm.SA_PASSWORD)
             form.cmbDatabase.Text = "OtherDB"
-            form.TextBox1.Text = "CREATE TABLE " & table & " (x INTEGER); INSERT INTO " & table & " VALUES (7);"
-            program.Click(form.Butforfun)
+            form.txtExecuteSQL.Text = "CREATE TABLE " & table & " (x INTEGER); INSERT INTO " & table & " VALUES (7);"
+            program.Click(form.btnAction)
             Assert.Equal("SQL script ran successfully", program.Last)
         End Using
         Assert.Equal(New Object() {7L}, Query("OtherDB", "SELECT x FROM " & table))
@@ -166,7 +166,7 @@ Public Class JobTests
             form.lblAccessDBPath.Text = folder
             form.txtUserName.Text = "sa"
             form.txtPassword.Text = RunningForm.SA_PASSWORD
-            program.Click(form.Butforfun)
+            program.Click(form.btnAction)
             Assert.Equal("The following files are missing in the folder " & folder & "." & vbCrLf & vbCrLf & "E20001.mdb" & vbCrLf & "System.mda ", program.Last)
         End Using
     End Sub

@@ -36,7 +36,7 @@ Public Class RuleTests
             Assert.Equal("Only 4 or 5 digit number is allowed for Port Number...", program.Last)
             Assert.Equal("", form.txtPortNo.Text)
             Assert.Null(serverFor("14a3"))
-            form.chkBackUpDB.Checked = True
+            form.rdoBackUpDB.Checked = True
             form.cmbServer.Text = RunningForm.Server
             Assert.Equal(RunningForm.Server, serverFor("1433"))
         End Using
@@ -98,7 +98,7 @@ Public Class RuleTests
         Try
             Using program As New RunningForm
                 Assert.True(program.Form.rdoChangeDB.Enabled)
-                Assert.False(program.Form.rdoRestoreDB.Enabled Or program.Form.chkBackUpDB.Enabled Or program.Form.rdDeleteDB.Enabled Or program.Form.RadioButton1.Enabled Or program.Form.rdAttachDB.Enabled Or program.Form.rdMigrateAccess.Enabled)
+                Assert.False(program.Form.rdoRestoreDB.Enabled Or program.Form.rdoBackUpDB.Enabled Or program.Form.rdDeleteDB.Enabled Or program.Form.rdoExecuteSQL.Enabled Or program.Form.rdAttachDB.Enabled Or program.Form.rdMigrateAccess.Enabled)
             End Using
         Finally
             key.SetValue("InstallationType", "Server")

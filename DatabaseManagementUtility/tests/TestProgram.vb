@@ -80,7 +80,7 @@ Friend Class RunningForm
     Public Function FetchDatabases(ByVal user As String, ByVal password As String, Optional ByVal serverName As String = Nothing) As List(Of String)
         If Form.chkLocal.Enabled Then ListNetworkServers()
         Form.cmbServer.Text = If(serverName, Server)
-        Click(Form.chkSqlAuth)
+        Click(Form.rdoSqlAuth)
         Form.txtUserName.Text = user
         Form.txtPassword.Text = password
         Click(Form.cmdConnect)
