@@ -153,16 +153,16 @@ Partial Friend Class Form1
         Dim connstr As String
         Dim strConnstring As String
         Dim inifile As SystemUtility.clsIniFile
-        Dim strProfilepath As String 'This variable stores the user profile path
+        Dim strWindowsPath As String 'This variable stores the Windows folder path
         Dim strFrontshellinipath As String 'Stores the frontshell.ini path
         Dim ICont As Integer 'To fetch the frontshell.ini path
         Dim servername As String
         Dim ServerPort As String
         Dim ret As Long 'To write commserver address and Database Connection info in the Frotshell.ini file
         Dim strDBConnection As String
-        Dim regedtKeysur As Microsoft.Win32.RegistryKey
+        Dim passwordKey As Microsoft.Win32.RegistryKey
         Dim strEncodedPwd As String
-        Dim strComassinstpath As String
+        Dim strInstallationType As String
         Dim strdbkeypath As String
         Dim registrytext As String
         Dim strErrMessage As String
@@ -172,13 +172,13 @@ Partial Friend Class Form1
         On Error GoTo ErrHnd
         My.Application.Log.WriteEntry(String.Concat(Now.ToString(), "  ::  ChangeDatabase In "))
 
-        'Get User profile path
-        strProfilepath = Environment.GetEnvironmentVariable("windir")
+        'Get the Windows folder path
+        strWindowsPath = Environment.GetEnvironmentVariable("windir")
         Me.Cursor = Cursors.WaitCursor
-        Dim ischecked() As Process
-        ischecked = Nothing
-        ischecked = Process.GetProcessesByName("Download32")
-        If ischecked.GetLength(0) >= 1 Then
+        Dim ispreviousinstance() As Process
+        ispreviousinstance = Nothing
+        ispreviousinstance = Process.GetProcessesByName("Download32")
+        If ispreviousinstance.GetLength(0) >= 1 Then
             MessageBox.Show("Compass 2.0 is found running on this machine.Please close Compass 2.0 and then run this utility.", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             My.Application.Log.WriteEntry(String.Concat(Now.ToString(), "  ::  Compass 2.0 is found running on this machine.Please close Compass 2.0 and then run this utility."))
         Else
@@ -222,10 +222,9 @@ Partial Friend Class Form1
                         Call SetDSNDetails(strDSN, "Trusted_Connection", DEF_NO)
                     End If
                     ' Update commserver address and Databse connection info Collectively in Frontshell.ini
-                    strFrontshellinipath = String.Concat(strProfilepath, "\\Frontshell.ini")
-                    ' strProfilepath holds %windir%, not a profile path, so Frontshell.ini is
-                    ' looked for in the Windows directory. Neither ini entry is written when that
-                    ' file is absent.
+                    strFrontshellinipath = String.Concat(strWindowsPath, "\\Frontshell.ini")
+                    ' Frontshell.ini is looked for in the Windows directory. Neither ini entry is
+                    ' written when that file is absent.
                     If File.Exists(strFrontshellinipath) = True Then
                         servername = Trim(cmbServer.Text)
                         If Not chkLocal.Checked Then
@@ -253,12 +252,12 @@ Partial Friend Class Form1
                             strDBConnection = strProvider & "server={" & strServerPortNum + "};Trusted_Connection=no;uid=" & Trim(txtUserName.Text) & ";database=" & Databasename
 
                             ' update password in its registry as it changes during every system format (system refresh)
-                            regedtKeysur = My.Computer.Registry.LocalMachine.CreateSubKey(REGPATH_FLEX_PASSWORD)
+                            passwordKey = My.Computer.Registry.LocalMachine.CreateSubKey(REGPATH_FLEX_PASSWORD)
                             strEncodedPwd = EncodeSQLPwd(Trim(txtPassword.Text))
                             ' CreateSubKey opens the key or creates it, and writing under HKLM
                             ' needs administrative rights.
-                            regedtKeysur.SetValue("avark", strEncodedPwd, Microsoft.Win32.RegistryValueKind.ExpandString)
-                            regedtKeysur.Close()
+                            passwordKey.SetValue("avark", strEncodedPwd, Microsoft.Win32.RegistryValueKind.ExpandString)
+                            passwordKey.Close()
 
                         End If
                         ret = WritePrivateProfileString("SETTINGS", "Database Connection", strDBConnection, strFrontshellinipath)
@@ -290,8 +289,8 @@ Partial Friend Class Form1
 
                     ' The database is updated only on a server installation, with the trust flag
                     ' taken from the authentication option.
-                    strComassinstpath = My.Computer.Registry.LocalMachine.OpenSubKey(REGPATH_COMPASSINSTALLATION).GetValue("InstallationType")
-                    If strComassinstpath = DEF_SERVER Then
+                    strInstallationType = My.Computer.Registry.LocalMachine.OpenSubKey(REGPATH_COMPASSINSTALLATION).GetValue("InstallationType")
+                    If strInstallationType = DEF_SERVER Then
                         If rdoWinAuth.Checked Then
                             UpdateDatabase(strServerPortNum, txtUserName.Text, txtPassword.Text, DEF_YES, Databasename, False)
                         Else

@@ -77,7 +77,7 @@ Partial Friend Class Form1
                 Dim strServ As String
                 Dim strComSer As String
                 strFrontShell = windir & "\\Frontshell.ini"
-                Dim strCon As Long
+                Dim ret As Long
                 Dim iSvrNameIdx As Integer
 
                 Dim strODBC As String
@@ -96,7 +96,7 @@ Partial Friend Class Form1
                     Else
                         strServ = "127.0.0.1"
                     End If
-                    strCon = WritePrivateProfileString("SETTINGS", "Comm Server Address", strServ, strFrontShell)
+                    ret = WritePrivateProfileString("SETTINGS", "Comm Server Address", strServ, strFrontShell)
                     Dim strOdbcSetting As String
                     Dim strPwd As String
 
@@ -112,7 +112,7 @@ Partial Friend Class Form1
                         RegKey.SetValue("avark", strPwd, RegistryValueKind.ExpandString)
                         RegKey.Close()
                     End If
-                    strCon = WritePrivateProfileString("SETTINGS", "Database Connection", strOdbcSetting, strFrontShell)
+                    ret = WritePrivateProfileString("SETTINGS", "Database Connection", strOdbcSetting, strFrontShell)
                 End If
 
                 Dim OdbcConnectionStr As String = String.Empty
@@ -142,8 +142,8 @@ Partial Friend Class Form1
                     File.Delete(strCacheODBFile)
                 End If
 
-                Dim strCompanyName As String = CType(My.Computer.Registry.LocalMachine.OpenSubKey(REGPATH_COMPASSINSTALLATION).GetValue("InstallationType"), String)
-                If (strCompanyName = DEF_SERVER) Then
+                Dim strInstallationType As String = CType(My.Computer.Registry.LocalMachine.OpenSubKey(REGPATH_COMPASSINSTALLATION).GetValue("InstallationType"), String)
+                If (strInstallationType = DEF_SERVER) Then
                     If bTrustConnect Then
                         UpdateDatabase(strServer, strUser, strPass, DEF_YES, strDatabase, False)
                     Else
@@ -194,9 +194,9 @@ ErrHandler:
         On Error GoTo ErrHandler
 
         Is64BitOperatingSystem = False
-        Dim module1Handle As System.Diagnostics.Process = System.Diagnostics.Process.GetCurrentProcess()
+        Dim currentProcess As System.Diagnostics.Process = System.Diagnostics.Process.GetCurrentProcess()
 
-        Is64BitOperatingSystem = ((IntPtr.Size = 8) Or (IntPtr.Size = 4 And IsWow64Process(module1Handle.Handle, Is64BitOperatingSystem) And Is64BitOperatingSystem))
+        Is64BitOperatingSystem = ((IntPtr.Size = 8) Or (IntPtr.Size = 4 And IsWow64Process(currentProcess.Handle, Is64BitOperatingSystem) And Is64BitOperatingSystem))
         Exit Function
 
 ErrHandler:
@@ -208,13 +208,13 @@ ErrHandler:
     Private Function IsWow64() As Boolean
         On Error GoTo ErrHandler
         IsWow64 = False
-        Dim strET As String = ""
+        Dim strSystemType As String = ""
         Dim strProgFiles As String = My.Computer.FileSystem.SpecialDirectories.ProgramFiles
         Dim objWMIService As ManagementObjectSearcher = New ManagementObjectSearcher("SELECT systemtype FROM Win32_ComputerSystem")
         For Each objItem As Management.ManagementObject In objWMIService.Get
-            strET = objItem("systemtype").ToString
+            strSystemType = objItem("systemtype").ToString
         Next
-        If LCase(strET).Contains("x64") Then IsWow64 = True
+        If LCase(strSystemType).Contains("x64") Then IsWow64 = True
         Exit Function
 
 ErrHandler:

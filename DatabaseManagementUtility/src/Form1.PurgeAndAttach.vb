@@ -45,34 +45,34 @@ Partial Friend Class Form1
     End Sub
     Private Sub btnBrowseAccessDB_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnBrowseAccessDB.Click
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "btnBrowseAccessDB_Click In ")
-        Dim shlApps As FolderBrowserDialog
-        shlApps = New FolderBrowserDialog()
-        shlApps.ShowNewFolderButton = False
-        shlApps.Description = "Select the folder that contains Download.mdb , history.mdb, E20001.mdb and System.mda"
+        Dim folderDialog As FolderBrowserDialog
+        folderDialog = New FolderBrowserDialog()
+        folderDialog.ShowNewFolderButton = False
+        folderDialog.Description = "Select the folder that contains Download.mdb , history.mdb, E20001.mdb and System.mda"
         ' Cancelling, or picking a folder for which validateInputAccessDBPath returns anything but
         ' 1, leaves the current path unchanged and shows no message.
-        If shlApps.ShowDialog() = Windows.Forms.DialogResult.OK AndAlso objClsCommon.validateInputAccessDBPath(shlApps.SelectedPath) = 1 Then
-            If objClsCommon.IsNetworkPath(shlApps.SelectedPath) Then
+        If folderDialog.ShowDialog() = Windows.Forms.DialogResult.OK AndAlso objClsCommon.validateInputAccessDBPath(folderDialog.SelectedPath) = 1 Then
+            If objClsCommon.IsNetworkPath(folderDialog.SelectedPath) Then
                 MessageBox.Show("Please do not select network paths or mapped drives ", UTILITY_NAME, MessageBoxButtons.OK)
             Else
                 ' This must come before DriveInfo below, which accepts only a drive root or letter
                 ' and throws for a UNC share root. Jumping to Line1 skips the "Out" log entry.
-                If shlApps.SelectedPath.StartsWith("\\") Then
+                If folderDialog.SelectedPath.StartsWith("\\") Then
                     MessageBox.Show("Please do not select network paths or mapped drives ", UTILITY_NAME, MessageBoxButtons.OK)
                     GoTo Line1
                 End If
-                Dim root As String = System.IO.Directory.GetDirectoryRoot(shlApps.SelectedPath)
+                Dim root As String = System.IO.Directory.GetDirectoryRoot(folderDialog.SelectedPath)
                 Dim DInfo As New DriveInfo(root)
                 ' Mapped drive letters pass the UNC test but report DriveType.Network here.
                 If DInfo.DriveType = System.IO.DriveType.Network Then
                     MessageBox.Show("Please do not select network paths or mapped drives ", UTILITY_NAME, MessageBoxButtons.OK)
                 Else
                     'Only Removable & Local Drives
-                    lblAccessDBPath.Text = shlApps.SelectedPath
+                    lblAccessDBPath.Text = folderDialog.SelectedPath
                     ' The label, strAccessDBPath and frmlogin.accessPath are set together from one
                     ' selection.
-                    strAccessDBPath = shlApps.SelectedPath
-                    frmlogin.accessPath = shlApps.SelectedPath
+                    strAccessDBPath = folderDialog.SelectedPath
+                    frmlogin.accessPath = folderDialog.SelectedPath
                 End If
             End If
         End If
@@ -213,27 +213,27 @@ Line1:
     End Sub
     Private Sub cmdBrowse_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdBrowse.Click
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "cmdBrowse_Click In ")
-        Dim shlApps As FolderBrowserDialog
-        shlApps = New FolderBrowserDialog()
-        shlApps.ShowNewFolderButton = False
-        shlApps.Description = "Please select the folder that contains SQL scripts to run"
-        If shlApps.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            If objClsCommon.IsNetworkPath(shlApps.SelectedPath) Then
+        Dim folderDialog As FolderBrowserDialog
+        folderDialog = New FolderBrowserDialog()
+        folderDialog.ShowNewFolderButton = False
+        folderDialog.Description = "Please select the folder that contains SQL scripts to run"
+        If folderDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            If objClsCommon.IsNetworkPath(folderDialog.SelectedPath) Then
                 MessageBox.Show("Please do not select network paths or mapped drives ", UTILITY_NAME, MessageBoxButtons.OK)
             Else
                 ' Same network checks as btnBrowseAccessDB_Click. Nothing here checks that the
                 ' folder holds scripts.
-                If shlApps.SelectedPath.StartsWith("\\") Then
+                If folderDialog.SelectedPath.StartsWith("\\") Then
                     MessageBox.Show("Please do not select network paths or mapped drives ", UTILITY_NAME, MessageBoxButtons.OK)
                     GoTo Line1
                 End If
-                Dim root As String = System.IO.Directory.GetDirectoryRoot(shlApps.SelectedPath)
+                Dim root As String = System.IO.Directory.GetDirectoryRoot(folderDialog.SelectedPath)
                 Dim DInfo As New DriveInfo(root)
                 If DInfo.DriveType = System.IO.DriveType.Network Then
                     MessageBox.Show("Please do not select network paths or mapped drives ", UTILITY_NAME, MessageBoxButtons.OK)
                 Else
                     'Only Removable & Local Drives
-                    txtSQLscript.Text = shlApps.SelectedPath
+                    txtSQLscript.Text = folderDialog.SelectedPath
                 End If
             End If
         End If
@@ -434,14 +434,14 @@ Line1:
                 MessageBox.Show("Please browse a MDF file to attach...")
                 Exit Sub
             End If
-            Dim ConnOpposeSvr As SqlConnection
-            Dim SqlCommand As SqlCommand
+            Dim connAttach As SqlConnection
+            Dim cmdAttach As SqlCommand
             ' This connection always uses Windows authentication against cmbServer.Text. The
             ' attach therefore runs under the account running this tool, not under the SQL login
             ' entered and checked above. An empty Database= leaves the login's default database.
-            Dim strconnOpposeSvr As String = "Server=" & cmbServer.Text & ";Database=;Integrated Security=SSPI"
-            ConnOpposeSvr = New SqlConnection(strconnOpposeSvr)
-            SqlCommand = New SqlCommand("", ConnOpposeSvr)
+            Dim strConnAttach As String = "Server=" & cmbServer.Text & ";Database=;Integrated Security=SSPI"
+            connAttach = New SqlConnection(strConnAttach)
+            cmdAttach = New SqlCommand("", connAttach)
             ' With the LDF included, an LDF path is required; without it, only the MDF file is
             ' named.
             If ChkLDFInclude.Checked = True Then
@@ -452,15 +452,15 @@ Line1:
                 ' The name sits inside square brackets, so each "]" is doubled to keep it part of
                 ' the identifier. Each "'" in the paths is doubled to keep it inside the quoted
                 ' literal. Example: a name of a]b becomes [a]]b].
-                SqlCommand.CommandText = "CREATE DATABASE [" & txtDbName.Text.Replace("]", "]]") & "] ON ( FILENAME = N'" & txtMdfFilePath.Text.Replace("'", "''") & "'), ( FILENAME = N'" & txtLdfFilePath.Text.Replace("'", "''") & "') FOR ATTACH"
+                cmdAttach.CommandText = "CREATE DATABASE [" & txtDbName.Text.Replace("]", "]]") & "] ON ( FILENAME = N'" & txtMdfFilePath.Text.Replace("'", "''") & "'), ( FILENAME = N'" & txtLdfFilePath.Text.Replace("'", "''") & "') FOR ATTACH"
             Else
-                SqlCommand.CommandText = "CREATE DATABASE [" & txtDbName.Text.Replace("]", "]]") & "] ON ( FILENAME = '" & txtMdfFilePath.Text.Replace("'", "''") & "') FOR ATTACH"
+                cmdAttach.CommandText = "CREATE DATABASE [" & txtDbName.Text.Replace("]", "]]") & "] ON ( FILENAME = '" & txtMdfFilePath.Text.Replace("'", "''") & "') FOR ATTACH"
             End If
-            ConnOpposeSvr.Open()
-            SqlCommand.ExecuteNonQuery()
+            connAttach.Open()
+            cmdAttach.ExecuteNonQuery()
             MessageBox.Show("Dtabase is attached Successfully")
-            SqlCommand.Dispose()
-            ConnOpposeSvr.Dispose()
+            cmdAttach.Dispose()
+            connAttach.Dispose()
         Catch ex As Exception
             My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString & " " & ex.Message.ToString, TraceEventType.Error)
             MessageBox.Show(Err.Description.ToString, UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning)

@@ -94,25 +94,25 @@ Partial Friend Class Form1
         Dim strFilename As String
         Dim strFileNames As ArrayList
         Dim sqlFileListPathForServer As String
-        Dim strSP, strDSN As String
+        Dim strSP, strConnString As String
         Dim srSQLFiles As StreamReader
         Dim iFile As Integer
-        Dim strTempBuffer1, strTempBuffer2 As String
+        Dim strShortPath, strToolArgs As String
         Dim serverInstanceName As String
         Dim serverToolsPath As String
 
         Try
             'Connectivity string for SQL Server Settings
             If strTrust = DEF_YES Then
-                strDSN = strProvider & "Server=" & Trim(strServer) & ";" & "Database=" & Trim(strDBName) & ";" & "Trusted_Connection=" & Trim(strTrust) & ";"
+                strConnString = strProvider & "Server=" & Trim(strServer) & ";" & "Database=" & Trim(strDBName) & ";" & "Trusted_Connection=" & Trim(strTrust) & ";"
             Else
-                strDSN = strProvider & "Server=" & Trim(strServer) & ";" & "Database=" & Trim(strDBName) & ";" & "Uid=" & Trim(strUser) & ";" & "Pwd=" & Trim(strPass) & ";"
+                strConnString = strProvider & "Server=" & Trim(strServer) & ";" & "Database=" & Trim(strDBName) & ";" & "Uid=" & Trim(strUser) & ";" & "Pwd=" & Trim(strPass) & ";"
             End If
             ' Single quotes in the name are doubled so the name stays inside the N'...' literal.
             ' The compatibility level is set to 80 before any upgrade script runs.
             strSP = "EXEC sp_dbcmptlevel N'" & Microsoft.VisualBasic.Replace(Trim(strDBName), "'", "''") & "', 80;"
             objConn = New ADODB.Connection
-            objConn.Open(strDSN)
+            objConn.Open(strConnString)
             ' A failure here is only logged. The upgrade scripts below still run.
             Try
                 objConn.Execute(strSP)
@@ -160,26 +160,26 @@ Partial Friend Class Form1
                     ' The short 8.3 form of the path is used because the -i argument below is not
                     ' quoted, so it must not contain spaces. The buffer is sized to the long path,
                     ' and Trim removes the unused padding.
-                    strTempBuffer1 = Space(strFilename.Length)
-                    GetShortPathName(strFilename, strTempBuffer1, strFilename.Length)
-                    strFilename = strTempBuffer1.ToString.Trim
-                    strTempBuffer2 = String.Empty
+                    strShortPath = Space(strFilename.Length)
+                    GetShortPathName(strFilename, strShortPath, strFilename.Length)
+                    strFilename = strShortPath.ToString.Trim
+                    strToolArgs = String.Empty
 
                     If strTrust = DEF_YES Then
                         ' Example arguments: " -S HOST\INST -d MyDb -i C:\SHORT~1\X.SQL". A
                         ' trusted connection omits -U and -P.
-                        strTempBuffer2 = String.Format(" -S {0} -d {1} -i {2}", strServer, strDBName, strFilename)
+                        strToolArgs = String.Format(" -S {0} -d {1} -i {2}", strServer, strDBName, strFilename)
                     Else
-                        strTempBuffer2 = String.Format(" -S {0} -d {1} -i {2} -U {3} -P {4}", strServer, strDBName, strFilename, strUser, strPass)
+                        strToolArgs = String.Format(" -S {0} -d {1} -i {2} -U {3} -P {4}", strServer, strDBName, strFilename, strUser, strPass)
                     End If
 
-                    objClsCommon.LaunchAppAndWait(serverToolsPath, strTempBuffer2)
+                    objClsCommon.LaunchAppAndWait(serverToolsPath, strToolArgs)
                 End If
             Next
 
             ' This runs only after every script has been launched. It uses the same connection
             ' string as the compatibility step.
-            EncryptDecryptUserPasswords(strDSN, True)
+            EncryptDecryptUserPasswords(strConnString, True)
 
         Catch ex As Exception
             My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "Exception caught :: " & ex.Message)

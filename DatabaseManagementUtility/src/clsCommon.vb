@@ -146,7 +146,7 @@ ErrHandler:
         Dim maxlen As Int32
         Dim strCon As String
         Dim strRes As String
-        Dim srvcount() As String
+        Dim arrServers() As String
 
         My.Application.Log.WriteEntry(Now.ToString() & "  ::  getSQLServerList In")
         If strProvider Is Nothing Then
@@ -180,7 +180,7 @@ ErrHandler:
         strRes = Mid(strRes, InStr(1, strRes, "Server={") + 8, InStr(1, strRes, "}") - (InStr(1, strRes, "Server={") + 8))
         My.Application.Log.WriteEntry(Now.ToString() & "  ::  getSQLServerList ::strOutCon = " & strRes)
 
-        srvcount = Split(strRes, ",", -1)
+        arrServers = Split(strRes, ",", -1)
 
         System.Windows.Forms.Cursor.Current = Cursors.Default
 
@@ -195,7 +195,7 @@ ErrHandler:
 ErrorRoutine:
         ' Nothing is returned when an error occurs before the split, so callers must allow for a
         ' missing array.
-        Return srvcount
+        Return arrServers
 ErrHandler:
         My.Application.Log.WriteException(Err.GetException)
         My.Application.Log.WriteException(Err.GetException.GetBaseException)
@@ -255,7 +255,7 @@ ErrHandler:
         Const EXMNAME As String = "BackUpDatabase"
         My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & EXMNAME & " In")
         Dim strConnString As String
-        Dim strShrinkqry As String
+        Dim strBackupQry As String
         Dim strBackUpPath As String
         Dim bIsfailed As Boolean
 
@@ -277,14 +277,14 @@ ErrHandler:
             strBackedupFileName = strBackUpPath
             ' Closing brackets in the name are doubled inside [ ], and quotes in the path are
             ' doubled inside the literal.
-            strShrinkqry = "BACKUP DATABASE [" & Replace(strDBName, "]", "]]") & "] TO DISK = '" & Replace(strBackUpPath, "'", "''") & "' WITH INIT, SKIP"
+            strBackupQry = "BACKUP DATABASE [" & Replace(strDBName, "]", "]]") & "] TO DISK = '" & Replace(strBackUpPath, "'", "''") & "' WITH INIT, SKIP"
 
-            My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & strShrinkqry)
+            My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & strBackupQry)
 
             bIsfailed = False
             ' Query errors are caught inside ExecuteSQLQuery and come back through bIsfailed; the
             ' Catch below sees only file-system errors such as CreateDirectory failing.
-            ExecuteSQLQuery(strShrinkqry, strConnString, True, bIsfailed)
+            ExecuteSQLQuery(strBackupQry, strConnString, True, bIsfailed)
             If bIsfailed = False Then
                 BackUpDatabase = True
                 My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & "Backup Successfully completed.Bak File path:" & strBackUpPath)
