@@ -84,7 +84,7 @@ Partial Friend Class Form1
 
 
         Catch ex As Exception
-            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString & " " & ex.Message.ToString, TraceEventType.Error)
+            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description & " " & ex.Message, TraceEventType.Error)
 
         End Try
         My.Application.Log.WriteEntry(Now.ToString & "  ::  LoadSQLServerList OUT ")
@@ -120,7 +120,7 @@ Partial Friend Class Form1
             End If
 
         Catch ex As Exception
-            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString & " " & ex.Message.ToString, TraceEventType.Error)
+            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description & " " & ex.Message, TraceEventType.Error)
             System.Windows.Forms.MessageBox.Show("Creating Backup of Database Failed", UTILITY_NAME, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         End Try
         My.Application.Log.WriteEntry(Now.ToString & "  ::  btnBackUp_Click OUT ")
@@ -170,7 +170,7 @@ Partial Friend Class Form1
                             System.Windows.Forms.MessageBox.Show("Database already exists Please enter new database name", UTILITY_NAME, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
                             RestoreDBname.Focus()
 
-                        ElseIf Not IsAlphaNumeric(RestoreDBname.Text.ToString) Then
+                        ElseIf Not IsAlphaNumeric(RestoreDBname.Text) Then
                             System.Windows.Forms.MessageBox.Show("Only alphabets, numbers and underscore are allowed in database name...", UTILITY_NAME, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
                             RestoreDBname.Focus()
                         ElseIf IsPrivilegedServer(strConnectionString) = False Then
@@ -197,7 +197,7 @@ Partial Friend Class Form1
             End If
 
         Catch ex As Exception
-            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString & " " & ex.Message.ToString, TraceEventType.Error)
+            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description & " " & ex.Message, TraceEventType.Error)
             ' These two error codes get a readable connection or login message. Every other error
             ' gets the generic restore failure.
             Select Case (Err.Number)
@@ -209,7 +209,7 @@ Partial Friend Class Form1
                     If ex.Message.Contains("Reason: The password of the account must be changed") Then
                         strErrMsg = "The password needs to be changed for the User hence login failed. Password can be changed using tools like SQL Server Management Studio. Please try connecting to the Database again after changing the User Password."
                     Else
-                        strErrMsg = objClsCommon.FormatErrorMessage(ex.Message.ToString)
+                        strErrMsg = objClsCommon.FormatErrorMessage(ex.Message)
                     End If
 
                     System.Windows.Forms.MessageBox.Show(strErrMsg, UTILITY_NAME, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
@@ -295,7 +295,6 @@ Partial Friend Class Form1
                 lbl_Bak_File.Show()
                 lblBackPath.BackColor = System.Drawing.Color.PaleTurquoise
                 lblBackPath.Show()
-                lblBackPath.BackColor = System.Drawing.Color.PaleTurquoise
                 frmDBSelection.Hide()
                 grpBakFiles.Show()
                 ' Restore, backup and delete work only against local servers. chkLocal is forced
@@ -314,7 +313,6 @@ Partial Friend Class Form1
 
                 Dim strDirPath As String = """" & strBakDirPath & """"
                 lblBackPath.Text = "Lists only backup files (*.bak) present at" & strDirPath & "." & vbCr & "To Restore/Purge database Place all .bak files in" & strDirPath
-                Dim strTmpPath As String = ""
                 Dim dir As New IO.DirectoryInfo(strBakDirPath)
                 Dim arrList() As IO.FileInfo = dir.GetFiles("*.bak")
 
@@ -448,7 +446,6 @@ Partial Friend Class Form1
 
         If System.IO.Directory.Exists(strSQLScriptPath) Then
             Dim DbADOconnection As ADODB.Connection
-            Dim dir As IO.DirectoryInfo
             Dim arrList() As String
             Dim strFilePath As String
 
@@ -468,7 +465,6 @@ Partial Friend Class Form1
                                       ";Uid=" & Trim(strUser) & ";Pwd=" & Trim(strPass) & ";"
             End If
 
-            dir = New IO.DirectoryInfo(strSQLScriptPath)
             arrList = IO.Directory.GetFiles(strSQLScriptPath, "*.sql")
             DbADOconnection = New ADODB.Connection
             ' Opening the connection is outside any Try here. A failure to connect propagates to

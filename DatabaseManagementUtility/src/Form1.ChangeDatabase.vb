@@ -90,12 +90,12 @@ Partial Friend Class Form1
                     migration(sender, e)
                 End If
 			ElseIf rdDeleteDB.Checked Then
-                DeleteDB(cmbDatabase.Text.ToString.Trim)
+                DeleteDB(cmbDatabase.Text.Trim)
 			End If
 			Me.Cursor = Cursors.Default
 		Catch ex As Exception
 			Me.Cursor = Cursors.Default
-			My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  " & VB.Err.Number.ToString & " " & VB.Err.Description.ToString() & " " & ex.Message.ToString(), TraceEventType.Error)
+			My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  " & VB.Err.Number.ToString & " " & VB.Err.Description & " " & ex.Message, TraceEventType.Error)
 			MessageBox.Show(objClsCommon.FormatErrorMessage(ex.Message), UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
 		End Try
 		My.Application.Log.WriteEntry(VB.Now.ToString & "  ::  btnAction_Click OUT ")
@@ -184,7 +184,6 @@ Partial Friend Class Form1
         Else
             inifile = New SystemUtility.clsIniFileClass
             connObj = New ADODB.Connection
-            connObj = New ADODB.Connection
             Dim bwinauth As Boolean
             bwinauth = False
 
@@ -222,7 +221,7 @@ Partial Friend Class Form1
                         Call SetDSNDetails(strDSN, "Trusted_Connection", DEF_NO)
                     End If
                     ' Update commserver address and Databse connection info Collectively in Frontshell.ini
-                    strFrontshellinipath = String.Concat(strWindowsPath, "\\Frontshell.ini")
+                    strFrontshellinipath = String.Concat(strWindowsPath, "\Frontshell.ini")
                     ' Frontshell.ini is looked for in the Windows directory. Neither ini entry is
                     ' written when that file is absent.
                     If File.Exists(strFrontshellinipath) = True Then
@@ -278,7 +277,7 @@ Partial Friend Class Form1
                     Dim strEdition As String
                     strEdition = objClsCommon.GetSQLEdition(Trim(strServerPortNum), Trim(txtUserName.Text), Trim(txtPassword.Text), TrustConnect, False, False)
                     ' An empty edition leaves any SQLEdition value already in the ini unchanged.
-                    If strEdition <> vbNullString Then inifile.ini_write("database", "SQLEdition", CStr(strEdition))
+                    If strEdition <> vbNullString Then inifile.ini_write("database", "SQLEdition", strEdition)
 
                     strdbkeypath = String.Concat(GetCompass20InstallPath(), "\Cache\odbc.con")
                     If File.Exists(strdbkeypath) = True Then File.Delete(strdbkeypath)
@@ -321,7 +320,7 @@ L0:
         Me.Cursor = Cursors.Default
         Exit Sub
 ErrHnd:
-        My.Application.Log.WriteEntry(String.Concat(VB.Now.ToString(), "  ::  ", Err.Number.ToString(), " ", Err.Description.ToString()), TraceEventType.Error)
+        My.Application.Log.WriteEntry(String.Concat(VB.Now.ToString(), "  ::  ", Err.Number.ToString(), " ", Err.Description), TraceEventType.Error)
         Select Case Err.Number
             'Invalid call to progressbar
             Case 727
@@ -334,7 +333,7 @@ ErrHnd:
                 If Err.Description.Contains("Reason: The password of the account must be changed") = True Then
                     strErrMessage = "The password needs to be changed for the User hence login failed. Password can be changed using tools like SQL Server Management Studio. Please try connecting to the Database again after changing the User Password."
                 Else
-                    strErrMessage = objClsCommon.FormatErrorMessage(Err.Description.ToString)
+                    strErrMessage = objClsCommon.FormatErrorMessage(Err.Description)
                 End If
                 If Not bSilent Then MessageBox.Show(strErrMessage, UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 GoTo L0

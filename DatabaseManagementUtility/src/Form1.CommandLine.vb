@@ -34,7 +34,6 @@ Partial Friend Class Form1
         Else
             bTrustConnect = False
         End If
-        connObj = New ADODB.Connection()
         If bTrustConnect Then
             connObj.ConnectionString = strProvider & "Server=" & strServer & ";Database=" & strDatabase & ";Trusted_Connection=Yes;"
             DBConStr = connObj.ConnectionString
@@ -76,7 +75,7 @@ Partial Friend Class Form1
                 Dim strFrontShell As String
                 Dim strServ As String
                 Dim strComSer As String
-                strFrontShell = windir & "\\Frontshell.ini"
+                strFrontShell = windir & "\Frontshell.ini"
                 Dim ret As Long
                 Dim iSvrNameIdx As Integer
 
@@ -178,7 +177,7 @@ CleanUp:
         Exit Sub
 
 ErrHandler:
-        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString, TraceEventType.Error)
+        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description, TraceEventType.Error)
         Select Case Err.Number
             Case 727
                 Resume Next
@@ -218,7 +217,7 @@ ErrHandler:
         Exit Function
 
 ErrHandler:
-        My.Application.Log.WriteEntry(Now.ToString & " IsWow64 ::  " & Err.Number.ToString & " " & Err.Description.ToString, TraceEventType.Error)
+        My.Application.Log.WriteEntry(Now.ToString & " IsWow64 ::  " & Err.Number.ToString & " " & Err.Description, TraceEventType.Error)
         If LCase(strProgFiles).Contains("(x86)") Then IsWow64 = True
 
     End Function
@@ -244,7 +243,7 @@ ErrHandler:
         Exit Sub
 
 ErrHandler:
-        My.Application.Log.WriteEntry(Now.ToString & "  CheckSilentInstall ::  " & Err.Number.ToString & " " & Err.Description.ToString, TraceEventType.Error)
+        My.Application.Log.WriteEntry(Now.ToString & "  CheckSilentInstall ::  " & Err.Number.ToString & " " & Err.Description, TraceEventType.Error)
 
 
     End Sub

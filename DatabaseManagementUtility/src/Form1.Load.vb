@@ -101,7 +101,7 @@ Partial Friend Class Form1
             End If
 
         Catch eX As Exception
-            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString & " " & eX.Message.ToString, TraceEventType.Error)
+            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description & " " & eX.Message, TraceEventType.Error)
             MessageBox.Show(objClsCommon.FormatErrorMessage(eX.Message), UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
 
@@ -173,9 +173,8 @@ Partial Friend Class Form1
         conn.Close()
         reader.Close()
 
-        ' company_active is compared as the string "1". The "= True" only restates the comparison
-        ' result.
-        If isCompanyActive = "1" = True Then
+        ' company_active is compared as the string "1".
+        If isCompanyActive = "1" Then
             IsEvdarioActive = True
         Else
             IsEvdarioActive = False
@@ -392,7 +391,7 @@ LExit:
         Exit Sub
 
 LError:
-        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString, TraceEventType.Error)
+        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description, TraceEventType.Error)
         If Not bSilent And Not bllEncryptDecrypt Then Err.Raise(Err.Number, Err.Source)
         GoTo LExit
 
@@ -421,7 +420,7 @@ LExit:
         Exit Function
 
 LError:
-        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString, TraceEventType.Error)
+        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description, TraceEventType.Error)
         GoTo LExit
     End Function
 
@@ -438,7 +437,7 @@ LError:
 
         ' Accepts three forms: "/server=SQL01", "/server= SQL01" and "/server = SQL01". For
         ' "/server=SQL01", iPos is 7 and Mid(..., 9) returns "SQL01" because Mid is 1-based.
-        iPos = CType(strParam(iCurPos), String).IndexOf("=")
+        iPos = strParam(iCurPos).IndexOf("=")
         If iPos > 0 Then
             If (iPos + 1) < strParam(iCurPos).Length Then
                 strArg = Mid(strParam(iCurPos), iPos + 2)
@@ -470,7 +469,7 @@ LError:
         If ParseArgument Then
             ' A value containing "/" is taken to be the next switch, so it is rejected and the
             ' target variable is left as it was.
-            If CType(strArg, String).IndexOf("/") = -1 Then
+            If strArg.IndexOf("/") = -1 Then
                 strDBParam = strArg.Trim()
             Else
                 'Invalid Argument Value encountered
@@ -482,7 +481,7 @@ LExit:
         Exit Function
 
 LError:
-        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString, TraceEventType.Error)
+        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description, TraceEventType.Error)
         ParseArgument = False
         GoTo LExit
     End Function
@@ -529,7 +528,7 @@ LExit:
         Exit Sub
 
 LError:
-        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString, TraceEventType.Error)
+        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description, TraceEventType.Error)
         ' Errors reach the caller only in interactive runs. Silent runs just log them.
         If Not bSilent Then Err.Raise(Err.Number, Err.Source, Err.Description)
         GoTo LExit
@@ -603,7 +602,7 @@ LExit:
         Exit Function
 
 LError:
-        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString, TraceEventType.Error)
+        My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description, TraceEventType.Error)
         GoTo LExit
     End Function
 
@@ -624,7 +623,7 @@ LError:
             End If
 
         Catch eX As Exception
-            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString & " " & eX.Message.ToString, TraceEventType.Error)
+            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description & " " & eX.Message, TraceEventType.Error)
             ' The exception is re-raised through Err only when not silent, so silent runs continue
             ' with the previous values.
             If Not bSilent Then Err.Raise(Err.Number, Err.Source, Err.Description)

@@ -18,7 +18,7 @@ Partial Friend Class Form1
     Private Sub PurgeDB(ByRef DBBackupFile As String)
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "PurgeDB In ")
         Try
-            Dim backupFilePath As String = strInstallPath & "\" & CStr("Backup") & "\" & DBBackupFile
+            Dim backupFilePath As String = strInstallPath & "\Backup\" & DBBackupFile
             If File.Exists(backupFilePath) Then
                 File.Delete(backupFilePath)
                 ' The entry is removed only after the delete succeeds, so a failed delete keeps it
@@ -298,7 +298,7 @@ Line1:
         OpenFileDialog1.Filter = "(*.mdf)|*.mdf"
         OpenFileDialog1.FileName = ""
         OpenFileDialog1.ShowDialog()
-        txtMdfFilePath.Text = OpenFileDialog1.FileName.ToString
+        txtMdfFilePath.Text = OpenFileDialog1.FileName
         ' Disabled so the path changes only through this dialog.
         txtMdfFilePath.Enabled = False
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "BtBrowseMDFfile_Click Out ")
@@ -310,7 +310,7 @@ Line1:
         ' Reset so that cancelling leaves the LDF path empty; the MDF path is left as it is.
         OpenFileDialog1.FileName = ""
         OpenFileDialog1.ShowDialog()
-        txtLdfFilePath.Text = OpenFileDialog1.FileName.ToString
+        txtLdfFilePath.Text = OpenFileDialog1.FileName
         txtLdfFilePath.Enabled = False
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "BtBrowseLDFfile_Click Out ")
     End Sub
@@ -418,7 +418,7 @@ Line1:
                 txtDbName.Focus()
                 Exit Sub
             End If
-            If Not IsAlphaNumeric(txtDbName.Text.ToString()) Then
+            If Not IsAlphaNumeric(txtDbName.Text) Then
                 MessageBox.Show("Only alphabets, numbers and underscore are allowed in database name...", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 txtDbName.Focus()
                 Exit Sub
@@ -462,8 +462,8 @@ Line1:
             cmdAttach.Dispose()
             connAttach.Dispose()
         Catch ex As Exception
-            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString & " " & ex.Message.ToString, TraceEventType.Error)
-            MessageBox.Show(Err.Description.ToString, UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description & " " & ex.Message, TraceEventType.Error)
+            MessageBox.Show(Err.Description, UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning)
         End Try
 Line1:
         My.Application.Log.WriteEntry(Now.ToString & "  ::  " & "BtAttachDB_Click Out ")

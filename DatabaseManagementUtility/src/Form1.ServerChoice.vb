@@ -32,7 +32,7 @@ Partial Friend Class Form1
 		Catch ex As Exception
 			' Err.Number and Err.Description come from the VB Err object that the Catch fills.
 			' They are logged next to ex.Message.
-			My.Application.Log.WriteEntry(Err.Number.ToString + " " + Err.Description.ToString + " " + ex.Message.ToString, TraceEventType.Error)
+			My.Application.Log.WriteEntry(Err.Number.ToString + " " + Err.Description + " " + ex.Message, TraceEventType.Error)
 		End Try
 
 	End Sub
@@ -46,7 +46,7 @@ Partial Friend Class Form1
             End
 
         Catch ex As Exception
-            My.Application.Log.WriteEntry(Now.ToString + "  ::  " + Err.Number.ToString + " " + Err.Description.ToString + " " + ex.Message.ToString, TraceEventType.Error)
+            My.Application.Log.WriteEntry(Now.ToString + "  ::  " + Err.Number.ToString + " " + Err.Description + " " + ex.Message, TraceEventType.Error)
 
         End Try
     End Sub

@@ -9,7 +9,6 @@ Imports System.Data.SqlClient
 Imports System.Data.Odbc
 Imports ODBCUtil
 Imports System.Security.Principal
-Imports DBAction
 
 Partial Friend Class Form1
 	Inherits System.Windows.Forms.Form
@@ -69,7 +68,7 @@ Partial Friend Class Form1
             cmbDatabase.Enabled = False
             cmbDatabase.Items.Clear()
         Catch ex As System.Exception
-            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString & " " & ex.Message.ToString, TraceEventType.Error)
+            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description & " " & ex.Message, TraceEventType.Error)
             ' In silent mode the error is only logged. Otherwise it is raised again to the caller.
             If bSilent = False Then
                 Err.Raise(Err.Number, Err.Source, Err.Description)
@@ -162,7 +161,7 @@ Partial Friend Class Form1
                     ' and Trim removes the unused padding.
                     strShortPath = Space(strFilename.Length)
                     GetShortPathName(strFilename, strShortPath, strFilename.Length)
-                    strFilename = strShortPath.ToString.Trim
+                    strFilename = strShortPath.Trim
                     strToolArgs = String.Empty
 
                     If strTrust = DEF_YES Then
@@ -264,7 +263,6 @@ Partial Friend Class Form1
         ' Return Value  : None
 
         My.Application.Log.WriteEntry(Now.ToString & "  ::  migration In ")
-        Dim strServer, strUser, strPass, strDBName As String
         Try
             Dim ServerString As String
             ServerString = ""
@@ -283,19 +281,19 @@ Partial Friend Class Form1
                 RestoreDBname.Focus()
             ElseIf (objClsCommon.isValidLogin(cmbServer.Text, txtUserName.Text, txtPassword.Text, TrustConnect)) Then
                 ' The migration continues only when the path check returns exactly 1.
-                If (objClsCommon.validateInputAccessDBPath(lblAccessDBPath.Text.ToString.Trim) = 1) Then
+                If (objClsCommon.validateInputAccessDBPath(lblAccessDBPath.Text.Trim) = 1) Then
                     If (objClsCommon.IsMSDE(cmbServer.Text, txtUserName.Text, txtPassword.Text, TrustConnect)) Then
-                        MessageBox.Show("You are trying to Connect to MSDE where Compass is not supported." & ChrW(13) + ChrW(10) & _
+                        MessageBox.Show("You are trying to Connect to MSDE where Compass is not supported." & vbCrLf & _
                                         "Please provide different SQL Server to proceed.", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         cmbServer.Focus()
                     ElseIf Is64BitInstance(objClsCommon.GetInstanceName(cmbServer.Text)) Then
-                        MessageBox.Show("You are trying to Connect to 64 Bit Server where Compass Migration is not supported." & ChrW(13) + ChrW(10) & _
+                        MessageBox.Show("You are trying to Connect to 64 Bit Server where Compass Migration is not supported." & vbCrLf & _
                                         "Please provide different SQL Server for Migration.", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         cmbServer.Focus()
                     ElseIf (objClsCommon.IsDatabaseExist(cmbServer.Text, txtUserName.Text, txtPassword.Text, TrustConnect, Trim(RestoreDBname.Text))) = True Then
                         MessageBox.Show("Database already exists Please enter new database name", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         RestoreDBname.Focus()
-                    ElseIf Not IsAlphaNumeric(RestoreDBname.Text.ToString) Then
+                    ElseIf Not IsAlphaNumeric(RestoreDBname.Text) Then
                         MessageBox.Show("Only alphabets, numbers and underscore are allowed in database name...", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         RestoreDBname.Focus()
                     ElseIf (IsPrivilegedServer(ServerString) = 0) Then
@@ -363,7 +361,7 @@ Partial Friend Class Form1
                 End If
             End If
         Catch ex As System.Exception
-            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString & " " & ex.Message.ToString, TraceEventType.Error)
+            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description & " " & ex.Message, TraceEventType.Error)
             ' These two error numbers take the login message path. An expired password is
             ' recognised only by this exact text in the error description.
             Select Case Err.Number
@@ -373,7 +371,7 @@ Partial Friend Class Form1
                     If Err.Description.Contains("Reason: The password of the account must be changed") Then
                         ErrorMessage = "The password needs to be changed for the User hence login failed. Password can be changed using tools like SQL Server Management Studio. Please try connecting to the Database again after changing the User Password."
                     Else
-                        ErrorMessage = objClsCommon.FormatErrorMessage(Err.Description.ToString())
+                        ErrorMessage = objClsCommon.FormatErrorMessage(Err.Description)
                     End If
                     MessageBox.Show(ErrorMessage, UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Case Else
@@ -409,11 +407,11 @@ Partial Friend Class Form1
                 MessageBox.Show("A database name cannot consist of all whitespace characters", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 cmbDatabase.Focus()
             ElseIf (objClsCommon.IsMSDE(cmbServer.Text, txtUserName.Text, txtPassword.Text, TrustConnect)) Then
-                MessageBox.Show("You are trying to Connect to MSDE where Compass is not supported." & ChrW(13) + ChrW(10) & _
+                MessageBox.Show("You are trying to Connect to MSDE where Compass is not supported." & vbCrLf & _
                                 "Please provide different SQL Server to proceed.", UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 cmbServer.Focus()
             ElseIf (objClsCommon.IsSystemDatabaseName(Trim(cmbDatabase.Text), Trim(cmbServer.Text)) = True) Then
-                MessageBox.Show("System database name '" & Trim(cmbDatabase.Text) & "' is not allowed. Please enter valid database name." & ChrW(13) + ChrW(10), UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                MessageBox.Show("System database name '" & Trim(cmbDatabase.Text) & "' is not allowed. Please enter valid database name." & vbCrLf, UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 RestoreDBname.Focus()
             ElseIf (LabelDB.Text.Equals(Databasename)) And (objClsCommon.GetInstanceName(cmbServer.Text) = objClsCommon.GetInstanceName(LabelServerName.Text)) Then
                 MessageBox.Show("The selected database '" & Databasename & "'  is active Compass Database, which can not be deleted. " & vbCrLf & _
@@ -449,7 +447,7 @@ Partial Friend Class Form1
                 End If
             End If
         Catch ex As System.Exception
-            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description.ToString & " " & ex.Message.ToString, TraceEventType.Error)
+            My.Application.Log.WriteEntry(Now.ToString & "  ::  " & Err.Number.ToString & " " & Err.Description & " " & ex.Message, TraceEventType.Error)
             Select Case Err.Number
                 Case -2147467259, -2147217843
                     Dim ErrorMessage As String = String.Empty
@@ -457,7 +455,7 @@ Partial Friend Class Form1
                     If Err.Description.Contains("Reason: The password of the account must be changed") Then
                         ErrorMessage = "The password needs to be changed for the User hence login failed. Password can be changed using tools like SQL Server Management Studio. Please try connecting to the Database again after changing the User Password."
                     Else
-                        ErrorMessage = objClsCommon.FormatErrorMessage(Err.Description.ToString())
+                        ErrorMessage = objClsCommon.FormatErrorMessage(Err.Description)
                     End If
                     MessageBox.Show(ErrorMessage, UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Case Else

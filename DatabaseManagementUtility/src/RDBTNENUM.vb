@@ -1,5 +1,4 @@
 Imports System.Data.SqlClient
-Imports DatabaseManagementUtility.DBCreationModule
 
 Public Enum RDBTNENUM
     ''' <summary>

@@ -291,7 +291,7 @@ ErrHandler:
             End If
 
         Catch ex As Exception
-            My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & Err.Number.ToString() & " " & Err.Description.ToString() & " " & ex.Message.ToString(), TraceEventType.Error)
+            My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & Err.Number.ToString() & " " & Err.Description & " " & ex.Message, TraceEventType.Error)
             If ex.Message.Contains("Access is denied") = True Then
                 MessageBox.Show("Please check access rights to the selected folder or Remove the Read-only property of folder" & System.Environment.NewLine & ex.Message, UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 GoTo ErrorRoutine
@@ -379,7 +379,7 @@ ErrorRoutine:
                 My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & "Restore Successfully completed")
 
             Catch ex As Exception
-                My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & Err.Number.ToString() & " " & Err.Description.ToString() & " " & ex.Message.ToString(), TraceEventType.Error)
+                My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & Err.Number.ToString() & " " & Err.Description & " " & ex.Message, TraceEventType.Error)
                 If ex.Message.Contains("The file must be decompressed") = True And ex.Message.Contains("is compressed but does not reside in a read-only database or filegroup") = True Then
                     Arg = "compact.exe"
                     strCmdArgs = " /u /s:""" & SvrDataPath & """ /a /q /i"
@@ -687,7 +687,7 @@ ErrorRoutine:
                 If ex.Message.Contains("Reason: The password of the account must be changed") = True Then
                     strErrorMsg = "The password needs to be changed for the User hence login failed. Password can be changed using tools like SQL Server Management Studio. Please try connecting to the Database again after changing the User Password."
                 Else
-                    strErrorMsg = FormatErrorMessage(ex.Message.ToString())
+                    strErrorMsg = FormatErrorMessage(ex.Message)
                 End If
                 MessageBox.Show(strErrorMsg, UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Try
@@ -698,7 +698,7 @@ ErrorRoutine:
             End If
 
             My.Application.Log.WriteException(Err.GetException)
-            My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & EXMNAME & " : " & ex.Message.ToString())
+            My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & EXMNAME & " : " & ex.Message)
         End Try
 
         My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & EXMNAME & " Out")
@@ -934,7 +934,7 @@ ErrHandler:
 
         Catch ex As Exception
             bIsfailed = True
-            My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & Err.Number.ToString() & " " & Err.Description.ToString() & " " & ex.Message.ToString(), TraceEventType.Error)
+            My.Application.Log.WriteEntry(Now.ToString() & "  ::  " & Err.Number.ToString() & " " & Err.Description & " " & ex.Message, TraceEventType.Error)
             ' bSilent takes precedence over bShowValidation: when set, no message is shown for any
             ' error.
             If bSilent Then
@@ -959,7 +959,7 @@ ErrHandler:
                     If ex.Message.Contains("Reason: The password of the account must be changed") = True Then
                         strErrorMsg = "The password needs to be changed for the User hence login failed. Password can be changed using tools like SQL Server Management Studio. Please try connecting to the Database again after changing the User Password."
                     Else
-                        strErrorMsg = FormatErrorMessage(ex.Message.ToString())
+                        strErrorMsg = FormatErrorMessage(ex.Message)
                     End If
                     MessageBox.Show(strErrorMsg, UTILITY_NAME, MessageBoxButtons.OK, MessageBoxIcon.Error)
                 End If
