@@ -1,5 +1,5 @@
 ''' <summary>
-''' The rules and error paths that the jobs rest on.
+''' The rules and error paths that the program's tasks rest on.
 ''' </summary>
 Public Class RuleTests
     Private ReadOnly Common As New ClsCommon

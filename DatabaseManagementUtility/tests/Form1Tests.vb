@@ -1,8 +1,8 @@
 ''' <summary>
-''' One test a job of the program, through Form1 as the program shows it, against the SQL Server
-''' stand-in and the installed environment of stubs/env.sh.
+''' One test for each task the program offers its user, through Form1 as the program shows it,
+''' against the SQL Server stand-in and the installed environment of stubs/env.sh.
 ''' </summary>
-Public Class JobTests
+Public Class Form1Tests
     Private ReadOnly Store As New ODBCUtil.ODBCUtil
 
     Private Shared Function BackupFolder() As String
