@@ -118,7 +118,7 @@ namespace CompassDotNetUtil
                                         {
                                             // Unlike the other branch, this path has no duplicate
                                             // check, so the same name can be added more than once.
-                                            this.arrPorts.Add(myMatch.Value.ToString());
+                                            this.arrPorts.Add(myMatch.Value);
                                         }
                                     }
                                 }
