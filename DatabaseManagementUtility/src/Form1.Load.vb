@@ -350,11 +350,7 @@ Partial Friend Class Form1
         ' A server installation run by a non-administrator is treated as a client, which leaves
         ' only Change Database enabled.
         If strInstallationType = DEF_SERVER Then
-            Dim objUser1 As WindowsIdentity
-            Dim objPrincipal1 As WindowsPrincipal
-            objUser1 = WindowsIdentity.GetCurrent
-            objPrincipal1 = New WindowsPrincipal(objUser1)
-            If Not objPrincipal1.IsInRole(WindowsBuiltInRole.Administrator) Then
+            If Not objPrincipal.IsInRole(WindowsBuiltInRole.Administrator) Then
                 strInstallationType = DEF_CLIENT
                 lblClientInstalln.Text = "Options other than ""Change Database"" are available for Administrators only."
             End If
