@@ -68,13 +68,13 @@ LINE:   If Isadmin = True Then
 
     End Sub
 
-    Private retval As Boolean
+    Private blnIsadmin As Boolean
     Public Property Isadmin() As Boolean
         Get
-            Return retval
+            Return blnIsadmin
         End Get
         Set(ByVal value As Boolean)
-            retval = value
+            blnIsadmin = value
         End Set
     End Property
 End Class
